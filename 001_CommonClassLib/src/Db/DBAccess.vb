@@ -46,7 +46,7 @@ Namespace Db
                 .AppendFormat("User Id={0};", aInitParam.Postgres.UserName)
                 .AppendFormat("Password={0};", aInitParam.Postgres.Password)
                 .AppendFormat("Database={0};", aInitParam.Postgres.DbName)
-                .AppendFormat("Encoding=UNICODE")
+                .AppendFormat("Encoding=UTF8")
             End With
 
             ' Creating the connection does not open it; Connect does that.
