@@ -1349,7 +1349,7 @@ Namespace Db
                 Dim oRet As Integer
 
                 sql = sql & "Delete from 顧客マスター"
-                sql = sql & String.Format(" where ""顧客ID""={0}", 顧客ID)
+                sql = sql & String.Format(" where ""顧客id""={0}", 顧客ID)
                 ' Both the id and the code must match. If the code has changed, no row matches and
                 ' the call throws.
                 sql = sql & String.Format(" and ""得意先コード""='{0}'", EscapeSql(得意先コード))
@@ -1873,7 +1873,7 @@ Namespace Db
                 Dim oRet As Integer
 
                 sql = sql & "Delete from 請求先マスター"
-                sql = sql & String.Format(" where ""請求先NO""={0}", 請求先NO)
+                sql = sql & String.Format(" where ""請求先no""={0}", 請求先NO)
 
                 ' The result is True whether or not a row matched.
                 oCmd = New NpgsqlCommand(sql, _con)

@@ -12,10 +12,7 @@ using DatType.MasterCustomerReg;
 
 using PayMaster;
 
-using CommonControlsLib.Interface;
-
 using CommonProcessLib;
-using CommonClassLib.Procedures;
 using CommonClassLib;
 using DatType.InstructionsNumber;
 using DatType;
@@ -719,9 +716,9 @@ namespace SalesInput
                 DataRow row = rows[0];
 
 
-                _consumptionTaxTableData.消費税 = (decimal)row["消費税"];
-                _consumptionTaxTableData.税率 = (decimal)row["税率"];
-                _consumptionTaxTableData.税 = (decimal)row["税"];
+                _consumptionTaxTableData.消費税 = (double)(decimal)row["消費税"];
+                _consumptionTaxTableData.税率 = (double)(decimal)row["税率"];
+                _consumptionTaxTableData.税 = (double)(decimal)row["税"];
 
             }
             catch(Exception ex)

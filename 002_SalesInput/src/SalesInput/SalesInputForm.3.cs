@@ -3,10 +3,11 @@ using System.Collections.Generic;
 using System.Data;
 using CommonClassLib;
 using DatType;
+using DatType.SalesInput;
+using DatType.InstructionsNumber;
 using System.Windows.Forms;
 using System.Linq;
 using CommonProcessLib;
-using MasutaMentenansu;
 using CommonControlsLib.Controls;
 
 namespace SalesInput

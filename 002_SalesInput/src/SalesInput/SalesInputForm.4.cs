@@ -4,8 +4,6 @@ using System.Media;
 using System.Security.Cryptography;
 using System.Windows.Forms;
 
-using Microsoft.Office.Core;
-using Microsoft.Office.Interop;
 using Excel = Microsoft.Office.Interop.Excel;
 
 namespace SalesInput
@@ -75,9 +73,9 @@ namespace SalesInput
         /// </summary>
         private static string DolStringFormat = "$ {0:#,0.00}";
 
-        private static int taxWordingColIndex = 54;
-        private static int taxWording1stRowIndex = 36;
-        private static int taxWording2ndRowIndex = 28;
+        private int taxWordingColIndex = 54;
+        private int taxWording1stRowIndex = 36;
+        private int taxWording2ndRowIndex = 28;
 
         #region フィールド
         private static string NETWORK_FILE_PATH = CommonClassLib.Globals.InitParam.NAS.GeneralAffairsPath;
@@ -85,29 +83,29 @@ namespace SalesInput
         /// <summary>
         /// 該当届書の印字に関するフィールド
         /// </summary>
-        private static int InvoicePrintingModelNamePosX = 4;
-        private static int InvoicePrintingQuantityPosX = 33;
-        private static int InvoicePrintingUnitX = 37;
-        private static int InvoicePrintingUnitPriceX = 40;
-        private static int InvoicePrintingAmountX = 50;
-        private static int InvoicePrintingRemarksX = 60;
-        private static int InvoicePrintingStartCol = 16;
-        private static int InvoicePrintingStartCol2nd = 2;
-        private static int RowMax1st = 18;
-        private static int RowMax2nd = 24;
-        private static int TotalRow1st = 34;
-        private static int TotalRow2nd = 26;
-        private static int AbstractCol = 8;
-        private static int DiscountRow1st = TotalRow1st - 1;
-        private static int DiscountRow2st = TotalRow2nd - 1;
-        private static int TotalTaxCol = 33;
-        private static int AmountCol = 46;
-        private static int TotalAmount = 59;
-        private static int AddressCol = 4;
-        private static int DateCol = 36;
-        private static int CustomerCodeCol = 44;
-        private static int SalesCol = 53;
-        private static int SlipNuCol = 61;
+        private int InvoicePrintingModelNamePosX = 4;
+        private int InvoicePrintingQuantityPosX = 33;
+        private int InvoicePrintingUnitX = 37;
+        private int InvoicePrintingUnitPriceX = 40;
+        private int InvoicePrintingAmountX = 50;
+        private int InvoicePrintingRemarksX = 60;
+        private int InvoicePrintingStartCol = 16;
+        private int InvoicePrintingStartCol2nd = 2;
+        private int RowMax1st = 18;
+        private int RowMax2nd = 24;
+        private int TotalRow1st = 34;
+        private int TotalRow2nd = 26;
+        private int AbstractCol = 8;
+        private int DiscountRow1st { get { return TotalRow1st - 1; } }
+        private int DiscountRow2st { get { return TotalRow2nd - 1; } }
+        private int TotalTaxCol = 33;
+        private int AmountCol = 46;
+        private int TotalAmount = 59;
+        private int AddressCol = 4;
+        private int DateCol = 36;
+        private int CustomerCodeCol = 44;
+        private int SalesCol = 53;
+        private int SlipNuCol = 61;
         private static string DELIVERY_EN_FileTemplateName = "納品書テンプレート.xls";
         private static string DELIVERY_DOL_FileTemplateName = "納品書テンプレート _English.xls";
         #endregion

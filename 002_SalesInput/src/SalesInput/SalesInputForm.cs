@@ -3,14 +3,11 @@ using System.Data;
 using System.Globalization;
 using System.Linq;
 using System.Windows.Forms;
-using CommonClassLib.Logging;
-using CommonClassLib.Exceptions;
 using CommonClassLib.Db;
 using System.IO;
 using CommonProcessLib;
-using CommonClassLib.ConsoleIF;
 using CommonControlsLib.Controls;
-using MasutaMentenansu.Database;
+using DatType.SalesInput;
 
 namespace SalesInput
 {

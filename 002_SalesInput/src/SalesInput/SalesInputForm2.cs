@@ -5,14 +5,12 @@ using System.ComponentModel;
 using System.Data;
 using System.Linq;
 using System.Text;
-using System.Data.SqlClient;
 using System.Windows.Forms;
 using CommonClassLib;
 using CommonControlsLib.Controls;
 using CommonClassLib.Db;
 using DatType.SalesInput;
 using CommonProcessLib;
-using MasutaMentenansu;
 using DatType.MasterCustomerReg;
 #endregion
 namespace SalesInput

@@ -101,4 +101,91 @@ namespace SalesInput
             salesDetailsMaster = new List<SalesDetailsMaster>();
         }
     }
+
+    /// <summary>
+    /// 売上詳細マスタクラス（DBAccess.Insert売上詳細マスターの1行）
+    /// </summary>
+    public class SalesDetailsMaster
+    {
+        /// <summary>
+        /// 売上詳細id
+        /// </summary>
+        public int 売上詳細id;
+
+        /// <summary>
+        /// 売上id
+        /// </summary>
+        public int 売上id;
+
+        /// <summary>
+        /// 工程no
+        /// </summary>
+        public int 工程no;
+
+        /// <summary>
+        /// 工程
+        /// </summary>
+        public string 工程;
+
+        /// <summary>
+        /// 工程詳細no
+        /// </summary>
+        public int 工程詳細no;
+
+        /// <summary>
+        /// 工程詳細
+        /// </summary>
+        public string 工程詳細;
+
+        /// <summary>
+        /// 数量
+        /// </summary>
+        public int 数量;
+
+        /// <summary>
+        /// ＠（単価）
+        /// </summary>
+        public double アットマーク;
+
+        /// <summary>
+        /// －調整金額
+        /// </summary>
+        public int マイナス調整金額;
+
+        /// <summary>
+        /// ＋調整金額
+        /// </summary>
+        public int プラス調整金額;
+
+        /// <summary>
+        /// 備考
+        /// </summary>
+        public string 備考;
+
+        /// <summary>
+        /// コンストラクタ
+        /// </summary>
+        public SalesDetailsMaster()
+        {
+            Clear();
+        }
+
+        /// <summary>
+        /// インスタンスを初期化します
+        /// </summary>
+        public void Clear()
+        {
+            売上詳細id = 0;
+            売上id = 0;
+            工程no = 0;
+            工程 = string.Empty;
+            工程詳細no = 0;
+            工程詳細 = string.Empty;
+            数量 = 0;
+            アットマーク = 0;
+            マイナス調整金額 = 0;
+            プラス調整金額 = 0;
+            備考 = string.Empty;
+        }
+    }
 }

@@ -76,7 +76,7 @@ Namespace Accessor.Db.Tables.PostgreSQL
             ' match. On an empty table MAX yields NULL, so no row matches. The table name is
             ' written out here rather than taken from TARGET_TABLE_NAME, so a rename must change
             ' both.
-            Dim whereOrders As String = """f/y"" = (SELECT MAX(""f/y"") FROM " & "集計日マスター" & ")"
+            Dim whereOrders As String = """F/Y"" = (SELECT MAX(""F/Y"") FROM " & "集計日マスター" & ")"
             Return MyBase.Select(whereOrders)
         End Function
 

@@ -1,0 +1,27 @@
+''' <summary>
+''' L1 DBAccess のクエリ
+''' </summary>
+<Collection("Settings")>
+Public Class DbAccessTests
+
+    ''' <summary>
+    ''' テストが登録した区分マスターの行を Select区分マスターFor区分id が区分コードをキーとして返す
+    ''' </summary>
+    <Fact>
+    Public Sub Select区分マスターFor区分id_ReturnsInsertedRows()
+        Dim pg As Accessor.Db.PostgreSQLDbAccessor = Globals.Accessor.PostgreSQL
+        Dim db As New Db.DBAccess(Globals.InitParam)
+        db.Connect()
+        pg.ExcuteSql("DELETE FROM 区分マスター WHERE 区分id = 9001")
+        pg.ExcuteSql("INSERT INTO 区分マスター (区分id, 区分コード, 名称) VALUES (9001, 1, '税込'), (9001, 2, '税抜')")
+        Try
+            Dim rows As DataRowCollection = db.Select区分マスターFor区分id(9001)
+            Assert.Equal(2, rows.Count)
+            Assert.Equal("税抜", rows.Find(2)("名称"))
+        Finally
+            pg.ExcuteSql("DELETE FROM 区分マスター WHERE 区分id = 9001")
+            db.Disconnect()
+        End Try
+    End Sub
+
+End Class

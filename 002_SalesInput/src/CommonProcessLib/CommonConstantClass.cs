@@ -1,0 +1,179 @@
+using System;
+using System.Drawing;
+using System.Globalization;
+using CommonClassLib;
+
+namespace CommonProcessLib
+{
+    /// <summary>
+    /// 業務共通の定数と処理
+    /// </summary>
+    public static class CommonConstantClass
+    {
+        #region コンボボックス
+
+        /// <summary>
+        /// 未選択項目のID(数値として読める値。単位の 0 は「単位なし」と同じ)
+        /// </summary>
+        public const string _BlankCode = "0";
+
+        /// <summary>
+        /// 未選択項目の表示名
+        /// </summary>
+        public const string _BlankName = "";
+
+        #endregion
+
+        #region 区分マスター
+
+        /// <summary>
+        /// 区分マスターの区分id:敬称
+        /// </summary>
+        public const int 区分コード_敬称 = 1;
+
+        #endregion
+
+        #region 実行モード
+
+        /// <summary>
+        /// 実行モード(設定ファイル mode/AppMode):CM
+        /// </summary>
+        public const string APP_MODE_CM = "CM";
+
+        /// <summary>
+        /// CMモードのフォーム背景色
+        /// </summary>
+        public static readonly Color CM_FORM_COLOR = Color.LightPink;
+
+        #endregion
+
+        #region 通貨
+
+        /// <summary>
+        /// 円建ての書式(ja-JP)
+        /// </summary>
+        public static readonly CultureInfo EnCultureInfo = CultureInfo.GetCultureInfo("ja-JP");
+
+        /// <summary>
+        /// ドル建ての書式(en-US)
+        /// </summary>
+        public static readonly CultureInfo DolCultureInfo = CultureInfo.GetCultureInfo("en-US");
+
+        #endregion
+
+        #region 出力先
+
+        /// <summary>
+        /// NAS が無い場合の納品書のローカル出力先(カレントフォルダからのパス。前後に区切りを含む)
+        /// </summary>
+        public const string LOCAL_DIRECTORY_SLIP_PATH = @"\OutPutDir\納品書\";
+
+        #endregion
+
+        #region 端数処理
+
+        /// <summary>
+        /// 端数処理:切捨て(IFractionProcessingKind.Drop と同じ値)
+        /// </summary>
+        private const int 端数処理_切捨て = 0;
+
+        /// <summary>
+        /// 端数処理:四捨五入(IFractionProcessingKind.Round と同じ値)
+        /// </summary>
+        private const int 端数処理_四捨五入 = 1;
+
+        /// <summary>
+        /// 端数処理:切上げ
+        /// </summary>
+        private const int 端数処理_切上げ = 2;
+
+        /// <summary>
+        /// 請求先の端数処理区分にそって小数点以下を処理します。
+        /// </summary>
+        /// <param name="value">値</param>
+        /// <param name="fraction">端数処理(0:切捨て、1:四捨五入、2:切上げ)</param>
+        /// <returns>整数にした値</returns>
+        public static int getFraction(double value, int fraction)
+        {
+            decimal target = (decimal)value;
+            switch (fraction)
+            {
+                case 端数処理_切捨て:
+                    return (int)OriginalMath.FractionProcessing(target, 0, IFractionProcessingKind.FractionProcessingKind.Drop);
+                case 端数処理_四捨五入:
+                    return (int)OriginalMath.FractionProcessing(target, 0, IFractionProcessingKind.FractionProcessingKind.Round);
+                case 端数処理_切上げ:
+                    //切捨てた値と異なる場合は、0から遠い方へ1進める
+                    decimal drop = (decimal)OriginalMath.FractionProcessing(target, 0, IFractionProcessingKind.FractionProcessingKind.Drop);
+                    if (drop != target)
+                    {
+                        drop += Math.Sign(target);
+                    }
+                    return (int)drop;
+                default:
+                    throw new ArgumentException(string.Format("端数処理の区分({0})が正しくありません。", fraction), "fraction");
+            }
+        }
+
+        #endregion
+
+        #region 文字列
+
+        /// <summary>
+        /// 会社の略称と正式名称
+        /// </summary>
+        private static readonly string[,] CompanyAcronyms =
+        {
+            { "(株)", "株式会社" }, { "（株）", "株式会社" }, { "㈱", "株式会社" },
+            { "(有)", "有限会社" }, { "（有）", "有限会社" }, { "㈲", "有限会社" },
+            { "(同)", "合同会社" }, { "（同）", "合同会社" },
+            { "(資)", "合資会社" }, { "（資）", "合資会社" },
+            { "(名)", "合名会社" }, { "（名）", "合名会社" },
+        };
+
+        /// <summary>
+        /// 金額の桁区切りの半角カンマを全角カンマに置き換えます。
+        /// Excel が文字列を数値に変えずに、記号と桁区切りを書いたとおりに表示するためです。
+        /// </summary>
+        /// <param name="value">書式化した金額</param>
+        /// <returns>置き換えた文字列</returns>
+        public static string ReplaceComma(string value)
+        {
+            return value.Replace(",", "，");
+        }
+
+        /// <summary>
+        /// 会社名の略称((株)、㈱ など)を正式名称(株式会社 など)に置き換えます。
+        /// </summary>
+        /// <param name="name">会社名</param>
+        /// <returns>置き換えた会社名</returns>
+        public static string changeCompanyAcronym(string name)
+        {
+            for (int i = 0; i < CompanyAcronyms.GetLength(0); i++)
+            {
+                name = name.Replace(CompanyAcronyms[i, 0], CompanyAcronyms[i, 1]);
+            }
+            return name;
+        }
+
+        #endregion
+
+        #region 日付
+
+        /// <summary>
+        /// 年度(4月始まり)を返します。1～3月は前年の年度です。
+        /// </summary>
+        /// <param name="targetDate">対象日</param>
+        /// <returns>年度</returns>
+        public static int getTargetDateYear(DateTime targetDate)
+        {
+            if (targetDate.Month < 4)
+            {
+                return targetDate.Year - 1;
+            }
+            return targetDate.Year;
+        }
+
+        #endregion
+    }
+}
