@@ -1,9 +1,6 @@
 using System;
 using System.Collections.Generic;
-using System.IO;
-using System.Linq;
 using CommonClassLib;
-using CommonClassLib.Initialize;
 using CommonClassLib.Types.Db;
 using CommonProcessLib;
 using CommonProcessLib.Process;
@@ -15,6 +12,7 @@ namespace SalesInput.Tests
     /// <summary>
     /// CommonProcessLib(端数処理、LeftB、社員情報の取得)のテスト
     /// </summary>
+    [Collection(FormTestSupport.Globals)]
     public class ProcessTests
     {
         #region 端数処理
@@ -76,7 +74,7 @@ namespace SalesInput.Tests
         public void GetData_登録済みと未登録の社員No()
         {
             const int 社員No = 990001;
-            UseProgramSettings();
+            FormTestSupport.UseProgramSettings();
             var accessor = Globals.Accessor.PostgreSQL;
             var key = new List<FieldValueType>
             {
@@ -109,31 +107,6 @@ namespace SalesInput.Tests
                 accessor.ExcuteSql("delete from 社員マスター where 社員id = :parameter0", key);
                 accessor.Disconnect();
             }
-        }
-
-        /// <summary>
-        /// プログラムの app_setting.ini(ログフォルダだけ一時フォルダに変更)で Globals を設定します。
-        /// </summary>
-        private static void UseProgramSettings()
-        {
-            DirectoryInfo dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
-            string source = null;
-            for (; dir != null && source == null; dir = dir.Parent)
-            {
-                string candidate = Path.Combine(dir.FullName, "src", "PayMaster", "app_setting.ini");
-                source = File.Exists(candidate) ? candidate : null;
-            }
-            Assert.NotNull(source);
-
-            string work = Path.Combine(Path.GetTempPath(), "ProcessTests_" + Guid.NewGuid().ToString("N"));
-            string log = Directory.CreateDirectory(Path.Combine(work, "log")).FullName;
-            string ini = Path.Combine(work, Globals.InitFileName);
-            File.WriteAllLines(ini, File.ReadAllLines(source)
-                .Select(line => line.StartsWith("LogFilePath=") ? "LogFilePath=" + log : line));
-
-            Globals.InitParam = new InitializingInfo(ini);
-            Globals.InitParam.Read();
-            Globals.Accessor = new CommonClassLib.Accessor.Accessor(Globals.InitParam);
         }
 
         #endregion

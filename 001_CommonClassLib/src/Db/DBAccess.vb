@@ -190,6 +190,33 @@ Namespace Db
         End Function
 
         ''' <summary>
+        ''' 社員マスターを全件取得します。
+        ''' </summary>
+        Public Function Select社員マスター() As DataRowCollection
+
+            Dim sql As String
+            Dim _select As NpgsqlCommand
+            Dim adapter As NpgsqlDataAdapter
+            Dim dt As DataTable
+
+            'SQL設定
+            sql = String.Empty
+            sql = sql & "Select 社員id, 氏名"
+            sql = sql & " From 社員マスター"
+            sql = sql & " ORDER by 社員id"
+
+            'Command 生成
+            _select = New NpgsqlCommand(sql, _con)
+            adapter = New NpgsqlDataAdapter(_select)
+
+            dt = New DataTable
+            adapter.Fill(dt)
+
+            Return dt.Rows
+
+        End Function
+
+        ''' <summary>
         ''' 区分マスターの内容を取得します。
         ''' </summary>
         Public Function Select区分マスターFor区分idAnd区分コード(ByVal 区分id As Integer, ByVal 区分コード As Integer) As DataRowCollection

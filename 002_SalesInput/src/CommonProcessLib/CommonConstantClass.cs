@@ -31,6 +31,21 @@ namespace CommonProcessLib
         /// </summary>
         public const int 区分コード_敬称 = 1;
 
+        /// <summary>
+        /// 区分マスターの区分id:税区分(区分コードが税区分の Id 1～3)
+        /// </summary>
+        public const int 区分id_税区分 = 2;
+
+        /// <summary>
+        /// 区分マスターの区分id:課税方法(区分コードが課税方法の Id 1～3)
+        /// </summary>
+        public const int 区分id_課税方法 = 3;
+
+        /// <summary>
+        /// 区分マスターの区分id:単位(区分コードが明細の単位)
+        /// </summary>
+        public const int 区分id_単位 = 4;
+
         #endregion
 
         #region 実行モード

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Data;
+using System.Linq;
 using System.Windows.Forms;
 using System.Globalization;
 
@@ -774,6 +775,31 @@ namespace SalesInput
             {
                 MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1);
             }
+        }
+
+        /// <summary>
+        /// Delete キーで選択した行を、UserDeletingRow の処理（明細データからの削除）を通して削除する
+        /// Mono の DataGridView は Delete キーの行削除で UserDeletingRow を起こさないため、画面側で削除する
+        /// </summary>
+        private void grid_KeyDown(object sender, KeyEventArgs e)
+        {
+            if (e.KeyCode != Keys.Delete || grid.IsCurrentCellInEditMode)
+            {
+                return;
+            }
+            // 後ろの行から削除し、削除していない行の番号をずらさない
+            foreach (DataGridViewRow row in grid.SelectedRows.Cast<DataGridViewRow>().OrderByDescending(r => r.Index).ToList())
+            {
+                DataGridViewRowCancelEventArgs args = new DataGridViewRowCancelEventArgs(row);
+                grid_UserDeletingRow(grid, args);
+                if (!args.Cancel)
+                {
+                    grid.Rows.Remove(row);
+                }
+            }
+            // 選択を外し、グリッド既定の Delete キー処理では削除させない
+            grid.ClearSelection();
+            e.Handled = true;
         }
 
         private void grid_UserDeletingRow(object sender, DataGridViewRowCancelEventArgs e)

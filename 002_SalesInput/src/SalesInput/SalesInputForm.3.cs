@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using CommonClassLib;
+using CommonClassLib.Db;
 using DatType;
 using DatType.SalesInput;
 using DatType.InstructionsNumber;
@@ -18,6 +19,93 @@ namespace SalesInput
     public partial class SalesInputForm : Form
     {
         #region 初期化
+
+        #region 画面初期化
+        /// <summary>
+        /// 画面ロード時処理
+        /// 一覧（課税方法、税区分、単位、明細区分、営業担当、顧客）を取得し、伝票日付に本日とその日の消費税を設定する
+        /// </summary>
+        private void SalesInputForm_Load(object sender, EventArgs e)
+        {
+            DBAccess db = null;
+            try
+            {
+                db = new DBAccess(Globals.InitParam);
+                db.Connect();
+
+                // 課税方法・税区分（区分コードが Id。税区分は未選択あり）
+                foreach (DataRow row in db.Select区分マスターFor区分id(CommonConstantClass.区分id_課税方法))
+                {
+                    this.cmb_TaxationMethod.Items.Add(new CustomComboBoxItemType(row["区分コード"].ToString(), row["名称"].ToString()));
+                }
+                this.cmb_TaxCategory.Items.Add(new CustomComboBoxItemType(CommonConstantClass._BlankCode, CommonConstantClass._BlankName));
+                foreach (DataRow row in db.Select区分マスターFor区分id(CommonConstantClass.区分id_税区分))
+                {
+                    this.cmb_TaxCategory.Items.Add(new CustomComboBoxItemType(row["区分コード"].ToString(), row["名称"].ToString()));
+                }
+                this.cmb_TaxationMethod.SelectedIndex = 0;
+                this.cmb_TaxCategory.SelectedIndex = 0;
+
+                // 単位（未選択あり）
+                DataTable unitTable = new DataTable();
+                unitTable.Columns.Add("Display");
+                unitTable.Columns.Add("Value", typeof(int));
+                DataTable detailTable = unitTable.Clone();
+                unitTable.Rows.Add(CommonConstantClass._BlankName, int.Parse(CommonConstantClass._BlankCode));
+                foreach (DataRow row in db.Select区分マスターFor区分id(CommonConstantClass.区分id_単位))
+                {
+                    unitTable.Rows.Add(row["名称"], row["区分コード"]);
+                }
+                this.clm_Unit.DataSource = unitTable;
+
+                // 明細区分（売上項目マスター）
+                this._DetailDatas = db.Select売上項目マスター();
+                foreach (DataRow row in this._DetailDatas)
+                {
+                    detailTable.Rows.Add(row["工程詳細名"], row["売上項目id"]);
+                }
+                this.clm_Detail.DataSource = detailTable;
+                // Mono は列の DataSource を既にある行（新規行）のセルに反映しないため、セルにも設定する
+                foreach (DataGridViewRow row in this.grid.Rows)
+                {
+                    ((DataGridViewComboBoxCell)row.Cells[this.clm_Unit.Index]).DataSource = unitTable;
+                    ((DataGridViewComboBoxCell)row.Cells[this.clm_Detail.Index]).DataSource = detailTable;
+                }
+
+                // 営業担当（未選択あり）
+                this.cmb_Sales.Items.Add(new CustomComboBoxItemType(CommonConstantClass._BlankCode, CommonConstantClass._BlankName));
+                foreach (DataRow row in db.Select社員マスター())
+                {
+                    this.cmb_Sales.Items.Add(new CustomComboBoxItemType(row["社員id"].ToString(), row["氏名"].ToString()));
+                }
+                this.cmb_Sales.SelectedIndex = 0;
+
+                // 顧客（Id 得意先コード、_Code 顧客ID。未選択の _Code も数値）
+                this.cmb_CustomerName.Items.Add(new CustomComboBoxItemType(CommonConstantClass._BlankCode, CommonConstantClass._BlankName, CommonConstantClass._BlankCode));
+                foreach (DataRow row in db.Select顧客マスター())
+                {
+                    this.cmb_CustomerName.Items.Add(new CustomComboBoxItemType(row["得意先コード"].ToString(), row["会社名"].ToString(), row["顧客id"].ToString()));
+                }
+                // 未選択の顧客を選ぶと、請求先も未選択の一覧になる
+                this.cmb_CustomerName.SelectedIndex = 0;
+
+                // 伝票日付（本日）とその日の消費税
+                this.dtp_DocumentDate.Value = DateTime.Today;
+                this.getConsumptionTaxTableData();
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+            finally
+            {
+                if (db != null)
+                {
+                    db.Disconnect();
+                }
+            }
+        }
+        #endregion
 
         #region 指示書番号データ初期化
         /// <summary>

@@ -67,6 +67,11 @@ namespace SalesInput
         /// 売上項目マスター（主キー 売上項目id で Find する）
         /// </summary>
         private System.Data.DataRowCollection _DetailDatas = null;
+
+        /// <summary>
+        /// 明細メニューでコピーした明細データ
+        /// </summary>
+        private DatType.SalesInput.SalesInputData _copySalesInputData = null;
         #endregion
 
         #region コンストラクタ
@@ -149,6 +154,8 @@ namespace SalesInput
             this.clm_Amount = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.clm_Remarks = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.cms_gridMenu = new System.Windows.Forms.ContextMenuStrip(this.components);
+            this.tsm_Copy = new System.Windows.Forms.ToolStripMenuItem();
+            this.tsm_Paste = new System.Windows.Forms.ToolStripMenuItem();
             this.label8 = new System.Windows.Forms.Label();
             this.txb_Memo = new System.Windows.Forms.TextBox();
             this.label17 = new System.Windows.Forms.Label();
@@ -160,6 +167,7 @@ namespace SalesInput
             this.label15 = new System.Windows.Forms.Label();
             this.tbx_TotalAmount = new System.Windows.Forms.TextBox();
             this.button1 = new System.Windows.Forms.Button();
+            this.btn_Entry = new System.Windows.Forms.Button();
             this.btn_Cancel = new System.Windows.Forms.Button();
             this.grb_RegistrationStatus.SuspendLayout();
             this.sendStatusBox.SuspendLayout();
@@ -703,6 +711,7 @@ namespace SalesInput
             // grid
             // 
             this.grid.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize;
+            this.grid.ContextMenuStrip = this.cms_gridMenu;
             this.grid.Columns.AddRange(new System.Windows.Forms.DataGridViewColumn[] {
             this.clm_InstructionsNumber,
             this.clm_Detail,
@@ -724,6 +733,7 @@ namespace SalesInput
             this.grid.CellFormatting += new System.Windows.Forms.DataGridViewCellFormattingEventHandler(this.grid_CellFormatting);
             this.grid.CellValidating += new System.Windows.Forms.DataGridViewCellValidatingEventHandler(this.grid_CellValidating);
             this.grid.EditingControlShowing += new System.Windows.Forms.DataGridViewEditingControlShowingEventHandler(this.grid_EditingControlShowing);
+            this.grid.KeyDown += new System.Windows.Forms.KeyEventHandler(this.grid_KeyDown);
             this.grid.RowsAdded += new System.Windows.Forms.DataGridViewRowsAddedEventHandler(this.grid_RowsAdded);
             this.grid.UserDeletingRow += new System.Windows.Forms.DataGridViewRowCancelEventHandler(this.grid_UserDeletingRow);
             // 
@@ -811,8 +821,25 @@ namespace SalesInput
             // 
             // cms_gridMenu
             // 
+            this.cms_gridMenu.Items.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.tsm_Copy,
+            this.tsm_Paste});
             this.cms_gridMenu.Name = "cms_gridMenu";
-            this.cms_gridMenu.Size = new System.Drawing.Size(61, 4);
+            this.cms_gridMenu.Size = new System.Drawing.Size(113, 48);
+            // 
+            // tsm_Copy
+            // 
+            this.tsm_Copy.Name = "tsm_Copy";
+            this.tsm_Copy.Size = new System.Drawing.Size(112, 22);
+            this.tsm_Copy.Text = "コピー";
+            this.tsm_Copy.Click += new System.EventHandler(this.tsm_Copy_Click);
+            // 
+            // tsm_Paste
+            // 
+            this.tsm_Paste.Name = "tsm_Paste";
+            this.tsm_Paste.Size = new System.Drawing.Size(112, 22);
+            this.tsm_Paste.Text = "貼り付け";
+            this.tsm_Paste.Click += new System.EventHandler(this.tsm_Paste_Click);
             // 
             // label8
             // 
@@ -923,6 +950,16 @@ namespace SalesInput
             this.button1.Visible = false;
             this.button1.Click += new System.EventHandler(this.button1_Click);
             // 
+            // btn_Entry
+            // 
+            this.btn_Entry.Location = new System.Drawing.Point(764, 640);
+            this.btn_Entry.Name = "btn_Entry";
+            this.btn_Entry.Size = new System.Drawing.Size(110, 30);
+            this.btn_Entry.TabIndex = 52;
+            this.btn_Entry.Text = "登録";
+            this.btn_Entry.UseVisualStyleBackColor = true;
+            this.btn_Entry.Click += new System.EventHandler(this.btn_Entry_Click);
+            // 
             // btn_Cancel
             // 
             this.btn_Cancel.Location = new System.Drawing.Point(880, 640);
@@ -939,6 +976,7 @@ namespace SalesInput
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.BackColor = System.Drawing.Color.LightBlue;
             this.ClientSize = new System.Drawing.Size(1002, 682);
+            this.Controls.Add(this.btn_Entry);
             this.Controls.Add(this.btn_Cancel);
             this.Controls.Add(this.button1);
             this.Controls.Add(this.tbx_TotalAmount);
@@ -999,6 +1037,7 @@ namespace SalesInput
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
             this.Text = "売上入力";
             this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.SalesInputForm_FormClosing);
+            this.Load += new System.EventHandler(this.SalesInputForm_Load);
             this.KeyDown += new System.Windows.Forms.KeyEventHandler(this.SalesInputForm_KeyDown);
             this.grb_RegistrationStatus.ResumeLayout(false);
             this.grb_RegistrationStatus.PerformLayout();
@@ -1073,6 +1112,8 @@ namespace SalesInput
         private System.Windows.Forms.DataGridViewTextBoxColumn clm_Amount;
         private System.Windows.Forms.DataGridViewTextBoxColumn clm_Remarks;
         private System.Windows.Forms.ContextMenuStrip cms_gridMenu;
+        private System.Windows.Forms.ToolStripMenuItem tsm_Copy;
+        private System.Windows.Forms.ToolStripMenuItem tsm_Paste;
         private System.Windows.Forms.Label label8;
         private System.Windows.Forms.TextBox txb_Memo;
         private System.Windows.Forms.Label label17;
@@ -1084,6 +1125,7 @@ namespace SalesInput
         private System.Windows.Forms.Label label15;
         private System.Windows.Forms.TextBox tbx_TotalAmount;
         private System.Windows.Forms.Button button1;
+        private System.Windows.Forms.Button btn_Entry;
         private System.Windows.Forms.Button btn_Cancel;
     }
 }

@@ -272,6 +272,42 @@ namespace SalesInput
         }
 
         /// <summary>
+        /// 明細メニュー「コピー」クリック時処理
+        /// </summary>
+        /// <param name="sender"></param>
+        /// <param name="e"></param>
+        private void tsm_Copy_Click(object sender, EventArgs e)
+        {
+            // 新規行には明細データが無いため、コピーしない
+            if (grid.CurrentRow != null && grid.CurrentRow.Index < this._SalesListDatas.Count)
+            {
+                this._copySalesInputData = this._SalesListDatas[grid.CurrentRow.Index];
+            }
+        }
+
+        /// <summary>
+        /// 明細メニュー「貼り付け」クリック時処理
+        /// </summary>
+        /// <param name="sender"></param>
+        /// <param name="e"></param>
+        private void tsm_Paste_Click(object sender, EventArgs e)
+        {
+            try
+            {
+                if (this._copySalesInputData != null)
+                {
+                    // 編集中のセルを先に確定し、明細データとグリッドの行の並びを揃えておく
+                    grid.EndEdit();
+                    this.setPasteGridData(this._copySalesInputData.DeepCopy());
+                }
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+        }
+
+        /// <summary>
         /// テスト用サンプルデータ生成
         /// </summary>
         /// <returns>テスト用サンプル明細データ</returns>
@@ -298,6 +334,97 @@ namespace SalesInput
         private void btn_Cancel_Click(object sender, EventArgs e)
         {
             Close();
+        }
+
+        /// <summary>
+        /// 登録ボタンクリック時処理
+        /// 入力チェック後、伝票を新しい伝票番号で登録し、納品書を出力して画面を閉じる
+        /// </summary>
+        /// <param name="sender"></param>
+        /// <param name="e"></param>
+        private void btn_Entry_Click(object sender, EventArgs e)
+        {
+            if (!this.checkEntryData())
+            {
+                return;
+            }
+
+            DBAccess db = null;
+            try
+            {
+                db = new DBAccess(CommonClassLib.Globals.InitParam);
+                db.Connect();
+                db.Transaction();
+
+                //伝票番号の採番
+                int slipNum = db.Select売上管理テーブルFor伝票番NextVal();
+
+                //売上管理テーブル（値引・為替レートは setUnitPrice・setRate と同じく読めない値を 0・なしとする）
+                int.TryParse(this.tbx_Discount.Text, out int discount);
+                double? rate = null;
+                if (this.rbn_Dol.Checked && double.TryParse(this.tbx_Rate.Text, out double dolRate))
+                {
+                    rate = dolRate;
+                }
+                db.Insert売上管理テーブル(slipNum, this.joinLines(this.lbx_InstructionsNumber.Text),
+                    int.Parse(this.cmb_CustomerName.SelectedItem._Code), int.Parse(this.cmb_Sales.SelectedItem.Id),
+                    this.dtp_DocumentDate.Value.Value, this.dtp_BillingDate.Value.Value, this.dtp_DatePayment.Value.Value,
+                    this.cmb_TaxCategory.SelectedItem.Id, 0, 0, CommonProcessLib.Types.LoginUserData.StaffData.社員ID,
+                    int.Parse(this.cmb_Billing.SelectedItem.Id), this.txb_Memo.Text, this.joinLines(this.tbx_EstimateNum.Text),
+                    int.Parse(this.cmb_TaxationMethod.SelectedItem.Id), discount, this.rbn_Dol.Checked ? 1 : 0, rate,
+                    this.rbt_Real.Checked ? 1 : 0, this.rbt_Send.Checked ? 1 : 0);
+
+                //売上明細テーブル（詳細番号は1から）
+                for (int i = 0; i < this._SalesListDatas.Count; i++)
+                {
+                    SalesInputData data = this._SalesListDatas[i];
+                    db.Insert売上明細テーブル(slipNum, i + 1, data.ModelName, data.MoreContent, (int)data.Quantity, data.Unit,
+                        (double)data.UnitPrice, data.Remarks, data.InstructionsNo, null, (double)data.UnitPriceTax, data.UnitPriceDol);
+                }
+
+                //納品書の送付先
+                DataRow billingRow = db.Select請求先マスターFor請求先no(int.Parse(this.cmb_Billing.SelectedItem.Id))[0];
+                this._billingMasterData = new DatType.MasterCustomerReg.BillingMasterData();
+                this._billingMasterData.PostCode = billingRow["郵便番号"].ToString();
+                this._billingMasterData.Address1 = billingRow["住所1"].ToString();
+                this._billingMasterData.Address2 = billingRow["住所2"].ToString();
+
+                db.Commit();
+                this._SlipNum = slipNum;
+                this.tbx_SlipNum.Text = slipNum.ToString();
+            }
+            catch (Exception ex)
+            {
+                if (db != null && db.isTransaction())
+                {
+                    db.Rollback();
+                }
+                this.ShowDefaultErrorMessageBox(ex.Message);
+                return;
+            }
+            finally
+            {
+                if (db != null)
+                {
+                    db.Disconnect();
+                }
+            }
+
+            //納品書出力
+            this.printingInvoice();
+
+            this._isClose = true;
+            this.Close();
+        }
+
+        /// <summary>
+        /// 複数行の番号をカンマ区切りにする（例 "A1\r\nA2\r\n" は "A1,A2"）
+        /// </summary>
+        /// <param name="text">1行に1つの番号</param>
+        /// <returns>カンマ区切りの番号</returns>
+        private string joinLines(string text)
+        {
+            return string.Join(",", text.Split(new char[] { '\r', '\n' }, StringSplitOptions.RemoveEmptyEntries));
         }
 
         /// <summary>
@@ -611,7 +738,7 @@ namespace SalesInput
                     {
                        
                         longValue *= -1;
-                        if (rowCnt <= this.RowMax1st)
+                        if (rowCnt < this.RowMax1st)
                         {
                             excelObject.SetTextForRange(this.InvoicePrintingModelNamePosX, this.DiscountRow1st, this.InvoicePrintingModelNamePosX, this.DiscountRow1st, "出精値引き");
                             discountValue = CommonConstantClass.ReplaceComma(longValue.ToString("C0", culture));
@@ -619,15 +746,16 @@ namespace SalesInput
                         }
                         else
                         {
-                            // Once the details spill past the first sheet, the discount line uses
-                            // the second-sheet discount row. This condition decides whether one
-                            // more sheet is copied to hold it.
-                            if (rowCnt % (this.RowMax2nd * (sheetCnt - 1) - this.RowMax1st) >= this.RowMax2nd)
+                            // The discount row is the last line row of a page. When the details fill
+                            // the last sheet (18 lines, 18 + 24, 18 + 48, ...), one more sheet is
+                            // copied to hold the discount, and the totals go to that sheet too.
+                            if ((rowCnt - this.RowMax1st) % this.RowMax2nd == 0)
                             {
                                 //シートのコピー
                                 sheetCnt++;
                                 excelObject.ExcelSheetCopy(sheetCnt);
                                 excelObject.SetSheetName(sheetCnt.ToString());
+                                printingColPos = this.InvoicePrintingStartCol2nd;
                             }
                             excelObject.SetTextForRange(this.InvoicePrintingModelNamePosX, this.DiscountRow2st, this.InvoicePrintingModelNamePosX, this.DiscountRow2st, "出精値引き");
                             discountValue = CommonConstantClass.ReplaceComma(longValue.ToString("C0", culture));

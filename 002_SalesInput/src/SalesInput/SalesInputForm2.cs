@@ -118,6 +118,14 @@ namespace SalesInput
                 {
                     return;
                 }
+                // Mono はコンボボックス列の値（Value）を表示名にしないため、一覧の表示名にする
+                DataRow comboItem = e.Value is string ? null : findComboItem(e.ColumnIndex, "Value", e.Value);
+                if (comboItem != null)
+                {
+                    e.Value = comboItem["Display"];
+                    e.FormattingApplied = true;
+                    return;
+                }
                 if (grid.Columns[e.ColumnIndex].Name.Equals(clm_Quantity.Name))
                 {
                     e.Value = int.Parse(e.Value.ToString());
@@ -160,9 +168,23 @@ namespace SalesInput
                 int rowIndex = e.RowIndex;
 
                 // 新規行の場合は処理しない
+                // Mono は新規行への最初の入力もこの時点では新規行のまま呼ぶため、行として確定した後に処理する
                 if (grid.Rows[e.RowIndex].IsNewRow)
                 {
+                    this.BeginInvoke((MethodInvoker)delegate
+                    {
+                        if (e.RowIndex < grid.Rows.Count && !grid.Rows[e.RowIndex].IsNewRow)
+                        {
+                            grid_CellEndEdit(sender, e);
+                        }
+                    });
                     return;
+                }
+                // Mono はコンボボックス列に表示名を値として入れるため、一覧の値（Value）に置き換える
+                DataRow comboItem = findComboItem(e.ColumnIndex, "Display", grid.Rows[e.RowIndex].Cells[e.ColumnIndex].Value);
+                if (grid.Rows[e.RowIndex].Cells[e.ColumnIndex].Value is string && comboItem != null)
+                {
+                    grid.Rows[e.RowIndex].Cells[e.ColumnIndex].Value = comboItem["Value"];
                 }
                 SalesInputData data;
                 // _SalesListDatas is kept index-aligned with the grid rows. A row index equal to
@@ -440,6 +462,24 @@ namespace SalesInput
                 MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
+
+        /// <summary>
+        /// コンボボックス列の一覧（Display, Value）から、field の値が value の行を探す
+        /// </summary>
+        /// <param name="columnIndex">列</param>
+        /// <param name="field">Display または Value</param>
+        /// <param name="value">値</param>
+        /// <returns>一致した行（コンボボックス列でない、または一致しない場合は null）</returns>
+        private DataRow findComboItem(int columnIndex, string field, object value)
+        {
+            DataTable items = (grid.Columns[columnIndex] as DataGridViewComboBoxColumn)?.DataSource as DataTable;
+            if (items == null || value == null)
+            {
+                return null;
+            }
+            return items.Select(string.Format("{0} = '{1}'", field, value.ToString().Replace("'", "''"))).FirstOrDefault();
+        }
+
         /// <summary>
         /// grdで入力開始前に値を編集して表示
         /// </summary>
