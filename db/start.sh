@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # PostgreSQL を起動し、ローカルの paymaster データベースを用意します。
-# --reset: データベースを作り直して db/schema.sql を読み込みます(テスト用)。
+# 新しく作るときは db/schema.sql と初期データ db/masters.sql を読み込みます。
+# --reset: データベースを作り直します(テスト用)。
 set -e
 cd "$(dirname "$0")"
 if ! pg_lsclusters -h | grep -q online; then
@@ -12,5 +13,5 @@ sql "-tc \"SELECT 1 FROM pg_roles WHERE rolname='paymaster'\"" | grep -q 1 \
 if [ "$1" = "--reset" ]; then sql "-c 'DROP DATABASE IF EXISTS paymaster'"; fi
 if ! sql "-tc \"SELECT 1 FROM pg_database WHERE datname='paymaster'\"" | grep -q 1; then
   sql "-c 'CREATE DATABASE paymaster OWNER paymaster'"
-  PGPASSWORD=paymaster psql -v ON_ERROR_STOP=1 -q -h 127.0.0.1 -U paymaster -d paymaster -f schema.sql
+  PGPASSWORD=paymaster psql -v ON_ERROR_STOP=1 -q -h 127.0.0.1 -U paymaster -d paymaster -f schema.sql -f masters.sql
 fi

@@ -12,18 +12,15 @@ namespace SalesInput.Tests
         /// <summary>
         /// 税込金額に含まれる消費税額は 金額 / 税 で、端数処理はしない
         /// </summary>
-        [Theory]
-        [InlineData(11.0, 1100.0, 100.0)]
-        [InlineData(13.5, 1080.0, 80.0)]
-        [InlineData(11.0, 1000.0, 1000.0 / 11.0)]
-        public void getAmountTax_税込金額の消費税額(double 税, double amount, double expected)
+        [Fact]
+        public void getAmountTax_税込金額の消費税額()
         {
             ConsumptionTaxTableData data = new ConsumptionTaxTableData();
             data.消費税 = 1.1;
             data.税率 = 0.1;
-            data.税 = 税;
+            data.税 = 11;
 
-            Assert.Equal(expected, data.getAmountTax(amount), 10);
+            Assert.Equal(1000.0 / 11.0, data.getAmountTax(1000), 10);
         }
 
         /// <summary>

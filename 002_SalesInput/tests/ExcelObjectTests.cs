@@ -37,14 +37,6 @@ namespace SalesInput.Tests
             File.Copy(template, path);
             return path;
         }
-
-        private static HSSFWorkbook Read(string path)
-        {
-            using (FileStream stream = File.OpenRead(path))
-            {
-                return new HSSFWorkbook(stream);
-            }
-        }
         #endregion
 
         [Fact]
@@ -71,7 +63,7 @@ namespace SalesInput.Tests
             excel.Visible(true);
             excel.Release();
 
-            HSSFWorkbook book = Read(path);
+            HSSFWorkbook book = FormTestSupport.ReadBook(path);
             Assert.Equal(2, sheetCount);
             Assert.Equal(2, book.NumberOfSheets);
             Assert.Equal("1", book.GetSheetName(0));
@@ -96,7 +88,7 @@ namespace SalesInput.Tests
             excel.ExcelSave();
             excel.Release();
 
-            ISheet sheet = Read(path).GetSheetAt(0);
+            ISheet sheet = FormTestSupport.ReadBook(path).GetSheetAt(0);
             Assert.Equal("2024/04/01", sheet.GetRow(2).GetCell(2).StringCellValue);
             Assert.Equal(1d, sheet.GetRow(8).GetCell(1).NumericCellValue);
             Assert.Equal("請求先A", sheet.GetRow(9).GetCell(2).StringCellValue);

@@ -3,8 +3,11 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Runtime.ExceptionServices;
 using System.Windows.Forms;
 using CommonClassLib.Initialize;
+using DatType.SalesInput;
+using NPOI.HSSF.UserModel;
 using Xunit;
 
 namespace SalesInput.Tests
@@ -25,6 +28,101 @@ namespace SalesInput.Tests
         /// <summary>Globals を設定するテストの [Collection] 名</summary>
         public const string Globals = "Globals";
 
+        private const BindingFlags Private = BindingFlags.Instance | BindingFlags.NonPublic;
+
+        #region 非公開メンバー
+
+        /// <summary>
+        /// 非公開フィールド(画面のコントロール、データ)の値を取得します
+        /// </summary>
+        /// <param name="target">画面などのオブジェクト</param>
+        /// <param name="name">フィールド名</param>
+        public static T Get<T>(object target, string name)
+        {
+            return (T)target.GetType().GetField(name, Private).GetValue(target);
+        }
+
+        /// <summary>
+        /// 非公開フィールドに値を設定します
+        /// </summary>
+        /// <param name="target">画面などのオブジェクト</param>
+        /// <param name="name">フィールド名</param>
+        /// <param name="value">値</param>
+        public static void Set(object target, string name, object value)
+        {
+            target.GetType().GetField(name, Private).SetValue(target, value);
+        }
+
+        /// <summary>
+        /// 非公開(protected を含む)メソッドを引数の型で選んで呼び、戻り値を返します。メソッドの例外はそのまま投げます
+        /// </summary>
+        /// <param name="target">画面などのオブジェクト</param>
+        /// <param name="name">メソッド名</param>
+        /// <param name="args">引数</param>
+        public static object Call(object target, string name, params object[] args)
+        {
+            try
+            {
+                return target.GetType().GetMethod(name, Private, null, args.Select(a => a.GetType()).ToArray(), null).Invoke(target, args);
+            }
+            catch (TargetInvocationException er)
+            {
+                ExceptionDispatchInfo.Capture(er.InnerException).Throw();
+                throw;
+            }
+        }
+
+        #endregion
+
+        #region 売上入力画面
+
+        /// <summary>
+        /// 設定を読み、画面を開く(Load で一覧を取得)。開くときの MessageBox は無いこと
+        /// </summary>
+        public static SalesInputForm OpenSalesInput()
+        {
+            UseProgramSettings();
+            SalesInputForm form = new SalesInputForm();
+            Assert.Empty(Run(() => form.Show()));
+            return form;
+        }
+
+        /// <summary>
+        /// 売上入力画面を終了確認なしで閉じる(閉じていれば何もしない)。閉じるときの MessageBox は無いこと
+        /// </summary>
+        public static void CloseSalesInput(SalesInputForm form)
+        {
+            if (form.IsDisposed)
+            {
+                return;
+            }
+            Set(form, "_isClose", true);
+            Assert.Empty(Run(() => form.Close()));
+            form.Dispose();
+        }
+
+        /// <summary>
+        /// 明細を画面のグリッドと明細データ(_SalesListDatas)に追加します(合計は再計算しません)
+        /// </summary>
+        public static void AddSalesLine(SalesInputForm form, SalesInputData line)
+        {
+            Call(form, "setGridData", line);
+            Get<List<SalesInputData>>(form, "_SalesListDatas").Add(line);
+        }
+
+        #endregion
+
+        /// <summary>
+        /// 出力された .xls を NPOI で読みます
+        /// </summary>
+        public static HSSFWorkbook ReadBook(string path)
+        {
+            using (FileStream stream = File.OpenRead(path))
+            {
+                return new HSSFWorkbook(stream);
+            }
+        }
+
         /// <summary>
         /// Program.Application_Startup と同じく、exe のフォルダ(テストの出力フォルダ)の app_setting.ini を読み、
         /// Globals.InitParam と Globals.Accessor を設定します。exe のフォルダから起動したときと同じく、
@@ -43,23 +141,6 @@ namespace SalesInput.Tests
             CommonClassLib.Globals.InitParam = new InitializingInfo(Path.Combine(appPath, CommonClassLib.Globals.InitFileName));
             CommonClassLib.Globals.InitParam.Read();
             CommonClassLib.Globals.Accessor = new CommonClassLib.Accessor.Accessor(CommonClassLib.Globals.InitParam);
-        }
-
-        /// <summary>
-        /// 売上入力画面が開くのに要るマスター(区分マスターの敬称・税区分・課税方法・単位、2019-10-01 から今日までの消費税テーブル 10%)を、
-        /// 無ければ登録します(テスト間で共有し、削除しません)。
-        /// </summary>
-        public static void UseSalesMasters()
-        {
-            Sql("insert into 区分マスター (区分id, 区分コード, 名称) values" +
-                " (1, 1, '様'), (1, 2, '御中')," +
-                " (2, 1, '明細ごと'), (2, 2, '伝票ごと'), (2, 3, '内税')," +
-                " (3, 1, '外税'), (3, 2, '内税'), (3, 3, '免税')," +
-                " (4, 1, '式'), (4, 2, '個')" +
-                " on conflict do nothing",
-                "insert into 消費税テーブル (消費税, 税率, 税, 税開始日付, 税終了日付)" +
-                " select 1.1, 0.1, 11, '2019-10-01', '2099-12-31'" +
-                " where not exists (select 1 from 消費税テーブル where 税開始日付 <= '2019-10-01' and 税終了日付 >= current_date)");
         }
 
         /// <summary>
@@ -109,7 +190,7 @@ namespace SalesInput.Tests
                     seen.Add(form);
                     if (IsMessageBox(form))
                     {
-                        messages.Add((string)form.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form));
+                        messages.Add(Get<string>(form, "msgbox_text"));
                         form.DialogResult = answer;
                         return;
                     }

@@ -10,6 +10,7 @@ using System.Windows.Forms;
 using CommonProcessLib;
 using CommonProcessLib.Types;
 using Xunit;
+using static SalesInput.Tests.FormTestSupport;
 
 namespace SalesInput.Tests
 {
@@ -109,7 +110,6 @@ namespace SalesInput.Tests
         public void メイン画面_ボタンで各画面を開く(string appMode)
         {
             FormTestSupport.UseProgramSettings();
-            FormTestSupport.UseSalesMasters();
             SetAppMode(appMode);
             bool cm = appMode == CommonConstantClass.APP_MODE_CM;
             List<Form> opened = new List<Form>();
@@ -119,15 +119,15 @@ namespace SalesInput.Tests
                 main.Show();
                 List<string> messages = FormTestSupport.Run(() =>
                 {
-                    Click(main, "btn_SalesInput");
-                    Click(main, "btn_PaymentDiff");
+                    Get<Button>(main, "btn_SalesInput").PerformClick();
+                    Get<Button>(main, "btn_PaymentDiff").PerformClick();
                 }, form =>
                 {
                     opened.Add(form);
                     Assert.Same(main, form.Owner);
                     if (form is SalesInputForm)
                     {
-                        typeof(SalesInputForm).GetField("_isClose", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(form, true);
+                        Set(form, "_isClose", true);
                     }
                 });
 
@@ -140,23 +140,14 @@ namespace SalesInput.Tests
         }
 
         /// <summary>
-        /// 画面のボタンを利用者と同じく押します
-        /// </summary>
-        private static void Click(Form form, string buttonName)
-        {
-            ((Button)form.Controls[buttonName]).PerformClick();
-        }
-
-        /// <summary>
         /// 設定の Mode.AppMode を変えます(ini の [mode] AppMode を書き換えたのと同じ)
         /// </summary>
         private static void SetAppMode(string appMode)
         {
             object settings = CommonClassLib.Globals.InitParam;
-            FieldInfo field = settings.GetType().GetField("_mode", BindingFlags.Instance | BindingFlags.NonPublic);
-            object mode = field.GetValue(settings);
+            object mode = Get<object>(settings, "_mode");
             mode.GetType().GetField("AppMode").SetValue(mode, appMode);
-            field.SetValue(settings, mode);
+            Set(settings, "_mode", mode);
         }
     }
 

@@ -4,10 +4,10 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using CommonControlsLib.Controls;
-using NPOI.HSSF.UserModel;
 using NPOI.SS.UserModel;
 using PaymentDiff;
 using Xunit;
+using static SalesInput.Tests.FormTestSupport;
 
 namespace SalesInput.Tests
 {
@@ -19,11 +19,6 @@ namespace SalesInput.Tests
     {
         private const int 請求先A = 990301;
         private const int 請求先B = 990302;
-
-        private static T Find<T>(Form form, string name) where T : Control
-        {
-            return (T)form.Controls.Find(name, true).Single();
-        }
 
         /// <summary>
         /// J3: 出力で保存先を指定すると、期間と請求先(C3～C5)、請求先ごとの入金予定(送付対象のみ、期間内、
@@ -62,17 +57,13 @@ namespace SalesInput.Tests
                 using (PaymentDiffForm form = new PaymentDiffForm())
                 {
                     form.Show();
-                    Find<CustomDateTimePicker>(form, "dtp_Start").Value = new DateTime(1999, 2, 1);
-                    Find<CustomDateTimePicker>(form, "dtp_End").Value = new DateTime(1999, 2, 28);
-                    messages = FormTestSupport.Run(() => Find<Button>(form, "btn_Output").PerformClick(), FormTestSupport.SaveAs(path));
+                    Get<CustomDateTimePicker>(form, "dtp_Start").Value = new DateTime(1999, 2, 1);
+                    Get<CustomDateTimePicker>(form, "dtp_End").Value = new DateTime(1999, 2, 28);
+                    messages = FormTestSupport.Run(() => Get<Button>(form, "btn_Output").PerformClick(), FormTestSupport.SaveAs(path));
                 }
 
                 Assert.Empty(messages);
-                ISheet sheet;
-                using (FileStream stream = File.OpenRead(path))
-                {
-                    sheet = new HSSFWorkbook(stream).GetSheetAt(0);
-                }
+                ISheet sheet = ReadBook(path).GetSheetAt(0);
                 Func<string, string> cell = address =>
                 {
                     NPOI.SS.Util.CellReference reference = new NPOI.SS.Util.CellReference(address);
@@ -105,9 +96,9 @@ namespace SalesInput.Tests
             using (PaymentDiffForm form = new PaymentDiffForm())
             {
                 form.Show();
-                CustomComboBox customers = Find<CustomComboBox>(form, "cmb_CustomersData");
-                CustomDateTimePicker start = Find<CustomDateTimePicker>(form, "dtp_Start");
-                CustomDateTimePicker end = Find<CustomDateTimePicker>(form, "dtp_End");
+                CustomComboBox customers = Get<CustomComboBox>(form, "cmb_CustomersData");
+                CustomDateTimePicker start = Get<CustomDateTimePicker>(form, "dtp_Start");
+                CustomDateTimePicker end = Get<CustomDateTimePicker>(form, "dtp_End");
                 DateTime today = DateTime.Today;
 
                 Assert.Equal("全て", customers.SelectedItem.Name);
@@ -126,7 +117,7 @@ namespace SalesInput.Tests
                 end.Value = new DateTime(2013, 1, 10);
                 start.Value = new DateTime(2013, 1, 10, 12, 0, 0);
                 Assert.Equal(new DateTime(2013, 1, 10), end.Value);
-                List<string> messages = FormTestSupport.Run(() => Find<Button>(form, "btn_Output").PerformClick());
+                List<string> messages = FormTestSupport.Run(() => Get<Button>(form, "btn_Output").PerformClick());
                 Assert.Equal(new[] { "終了日付が開始日付よりも小さいです" }, messages);
             }
         }

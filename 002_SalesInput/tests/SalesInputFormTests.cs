@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using CommonClassLib.Db;
 using CommonControlsLib.Controls;
@@ -14,6 +13,7 @@ using DatType.SalesInput;
 using NPOI.HSSF.UserModel;
 using NPOI.SS.UserModel;
 using Xunit;
+using static SalesInput.Tests.FormTestSupport;
 
 namespace SalesInput.Tests
 {
@@ -24,19 +24,7 @@ namespace SalesInput.Tests
     [Collection(FormTestSupport.Globals)]
     public class SalesInputFormTests
     {
-        private const BindingFlags Private = BindingFlags.Instance | BindingFlags.NonPublic;
-
         #region 共通
-
-        private static T Get<T>(SalesInputForm form, string name)
-        {
-            return (T)typeof(SalesInputForm).GetField(name, Private).GetValue(form);
-        }
-
-        private static void Call(SalesInputForm form, string name, params object[] args)
-        {
-            typeof(SalesInputForm).GetMethod(name, Private, null, args.Select(a => a.GetType()).ToArray(), null).Invoke(form, args);
-        }
 
         private const string Cleanup =
             "delete from 売上明細テーブル where 伝票番号 in (select 伝票番号 from 売上管理テーブル where \"顧客ID\" = 990501);" +
@@ -54,7 +42,6 @@ namespace SalesInput.Tests
         private static SalesInputForm Open()
         {
             FormTestSupport.UseProgramSettings();
-            FormTestSupport.UseSalesMasters();
             FormTestSupport.Sql(Cleanup,
                 "insert into 顧客マスター (顧客id, 得意先コード, 会社名) values (990501, 'T990501', '(株)売上商事')",
                 "insert into 請求先マスター (請求先no, 請求先名, 郵便番号, 住所1, 住所2, 締日1, 回収予定月数, 回収予定日数, 端数処理, 課税方法, 税率, 敬称)" +
@@ -62,9 +49,7 @@ namespace SalesInput.Tests
                 "insert into 顧客請求先組合せマスター (顧客id, 請求先no) values (990501, 990501)",
                 "insert into 社員マスター (社員id, 氏名) values (990501, '営業 花子')",
                 "insert into 売上項目マスター (売上項目id, 工程no, 工程名, 工程詳細no, 工程詳細名) values (990501, 1, '加工', 1, '切削')");
-            SalesInputForm form = new SalesInputForm();
-            Assert.Empty(FormTestSupport.Run(() => form.Show()));
-            return form;
+            return OpenSalesInput();
         }
 
         /// <summary>
@@ -72,13 +57,14 @@ namespace SalesInput.Tests
         /// </summary>
         private static void Close(SalesInputForm form)
         {
-            if (!form.IsDisposed)
+            try
             {
-                typeof(SalesInputForm).GetField("_isClose", Private).SetValue(form, true);
-                FormTestSupport.Run(() => form.Close());
-                form.Dispose();
+                CloseSalesInput(form);
             }
-            FormTestSupport.Sql(Cleanup);
+            finally
+            {
+                FormTestSupport.Sql(Cleanup);
+            }
         }
 
         /// <summary>
@@ -90,9 +76,7 @@ namespace SalesInput.Tests
             Get<CustomComboBox>(form, "cmb_Sales").ItemSelect("990501");
             for (int i = 0; i < count; i++)
             {
-                SalesInputData line = new SalesInputData { MoreContent = "990501", ModelName = name(i), Quantity = 1, Unit = 2, UnitPrice = 1000, UnitPriceTax = 1100 };
-                Call(form, "setGridData", line);
-                Get<List<SalesInputData>>(form, "_SalesListDatas").Add(line);
+                AddSalesLine(form, new SalesInputData { MoreContent = "990501", ModelName = name(i), Quantity = 1, Unit = 2, UnitPrice = 1000, UnitPriceTax = 1100 });
             }
             Get<TextBox>(form, "tbx_Discount").Text = "100";
             Call(form, "setUnitPrice");
@@ -198,7 +182,7 @@ namespace SalesInput.Tests
 
                 grid.CurrentCell = grid.Rows[0].Cells["clm_ModelName"];
                 grid.Rows[0].Selected = true;
-                Assert.Empty(FormTestSupport.Run(() => typeof(DataGridView).GetMethod("OnKeyDown", Private).Invoke(grid, new object[] { new KeyEventArgs(Keys.Delete) })));
+                Assert.Empty(FormTestSupport.Run(() => Call(grid, "OnKeyDown", new KeyEventArgs(Keys.Delete))));
 
                 Assert.Equal(new[] { "部品A", "部品B" }, lines.Select(l => l.ModelName));
                 Assert.Equal(3, grid.Rows.Count);
@@ -268,11 +252,7 @@ namespace SalesInput.Tests
                 }
 
                 path = InvoicePath(slipNum.ToString(), "お客様登録");
-                ISheet sheet;
-                using (FileStream stream = File.OpenRead(path))
-                {
-                    sheet = new HSSFWorkbook(stream).GetSheet("1");
-                }
+                ISheet sheet = ReadBook(path).GetSheet("1");
                 Assert.Equal(new[] { "100-0001", "東京都千代田区1-1", "売上ビル5F", "売上商事 本社 御中" }, new[] { 2, 3, 4, 5 }.Select(r => Cell(sheet, r, 4)));
                 Assert.Equal(new[] { DateTime.Today.ToString("yyyy/MM/dd"), "T990501", "営業 花子", slipNum.ToString() }, new[] { 36, 44, 53, 61 }.Select(c => Cell(sheet, 5, c)));
                 Assert.Equal(new[] { "部品1", "1", "個", "￥1，000", "部品2" }, new[] { Cell(sheet, 16, 4), Cell(sheet, 16, 33), Cell(sheet, 16, 37), Cell(sheet, 16, 50), Cell(sheet, 17, 4) });
@@ -302,15 +282,11 @@ namespace SalesInput.Tests
             {
                 Fill(form, 42, i => "L" + (i + 1));
                 Get<TextBox>(form, "tbx_SlipNum").Text = "P990501";
-                typeof(SalesInputForm).GetField("_billingMasterData", Private).SetValue(form, new BillingMasterData { PostCode = "100-0001", Address1 = "東京都" });
+                Set(form, "_billingMasterData", new BillingMasterData { PostCode = "100-0001", Address1 = "東京都" });
 
                 Assert.Empty(FormTestSupport.Run(() => Call(form, "printingInvoice")));
 
-                HSSFWorkbook book;
-                using (FileStream stream = File.OpenRead(path))
-                {
-                    book = new HSSFWorkbook(stream);
-                }
+                HSSFWorkbook book = ReadBook(path);
                 Assert.Equal(new[] { "1", "2", "3" }, Enumerable.Range(0, book.NumberOfSheets).Select(i => book.GetSheetName(i)));
                 Assert.Equal(new[] { "L1", "L18" }, new[] { Cell(book.GetSheet("1"), 16, 4), Cell(book.GetSheet("1"), 33, 4) });
                 Assert.Equal(new[] { "L19", "L42" }, new[] { Cell(book.GetSheet("2"), 2, 4), Cell(book.GetSheet("2"), 25, 4) });

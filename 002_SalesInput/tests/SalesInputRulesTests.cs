@@ -2,12 +2,12 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using CommonControlsLib.Controls;
 using DatType.MasterCustomerReg;
 using DatType.SalesInput;
 using Xunit;
+using static SalesInput.Tests.FormTestSupport;
 
 namespace SalesInput.Tests
 {
@@ -18,53 +18,7 @@ namespace SalesInput.Tests
     [Collection(FormTestSupport.Globals)]
     public class SalesInputRulesTests
     {
-        private const BindingFlags Private = BindingFlags.Instance | BindingFlags.NonPublic;
-
         #region 共通
-
-        private static T Get<T>(SalesInputForm form, string name)
-        {
-            return (T)typeof(SalesInputForm).GetField(name, Private).GetValue(form);
-        }
-
-        private static void Set(SalesInputForm form, string name, object value)
-        {
-            typeof(SalesInputForm).GetField(name, Private).SetValue(form, value);
-        }
-
-        private static object Call(SalesInputForm form, string name, params object[] args)
-        {
-            try
-            {
-                return typeof(SalesInputForm).GetMethod(name, Private, null, args.Select(a => a.GetType()).ToArray(), null).Invoke(form, args);
-            }
-            catch (TargetInvocationException er)
-            {
-                throw er.InnerException;
-            }
-        }
-
-        /// <summary>
-        /// 画面を開く(Load で一覧を取得)。開くときの MessageBox は無いこと
-        /// </summary>
-        private static SalesInputForm Open()
-        {
-            FormTestSupport.UseProgramSettings();
-            FormTestSupport.UseSalesMasters();
-            SalesInputForm form = new SalesInputForm();
-            Assert.Empty(FormTestSupport.Run(() => form.Show()));
-            return form;
-        }
-
-        /// <summary>
-        /// 終了確認なしで閉じる
-        /// </summary>
-        private static void Close(SalesInputForm form)
-        {
-            Set(form, "_isClose", true);
-            Assert.Empty(FormTestSupport.Run(() => form.Close()));
-            form.Dispose();
-        }
 
         private static string[] GridRow(SalesInputForm form, int row, params string[] columns)
         {
@@ -118,7 +72,7 @@ namespace SalesInput.Tests
         public void 見積番号読込_明細と顧客請求先営業担当日付が入る()
         {
             Insert見積();
-            SalesInputForm form = Open();
+            SalesInputForm form = OpenSalesInput();
             try
             {
                 Get<CustomDateTimePicker>(form, "dtp_DocumentDate").Value = new DateTime(2023, 1, 25);
@@ -145,7 +99,7 @@ namespace SalesInput.Tests
             }
             finally
             {
-                Close(form);
+                CloseSalesInput(form);
                 FormTestSupport.Sql(Cleanup見積);
             }
         }
@@ -158,7 +112,7 @@ namespace SalesInput.Tests
         public void 指示書番号読込_指示書の見積の明細と顧客請求先が入る()
         {
             Insert見積();
-            SalesInputForm form = Open();
+            SalesInputForm form = OpenSalesInput();
             try
             {
                 Get<CustomDateTimePicker>(form, "dtp_DocumentDate").Value = new DateTime(2023, 1, 10);
@@ -179,7 +133,7 @@ namespace SalesInput.Tests
             }
             finally
             {
-                Close(form);
+                CloseSalesInput(form);
                 FormTestSupport.Sql(Cleanup見積);
             }
         }
@@ -192,7 +146,7 @@ namespace SalesInput.Tests
         public void 読込のエラー_空欄と10件超と該当なしと顧客請求先違い()
         {
             Insert見積();
-            SalesInputForm form = Open();
+            SalesInputForm form = OpenSalesInput();
             try
             {
                 TextBox estimate = Get<TextBox>(form, "tbx_EstimateNum");
@@ -238,7 +192,7 @@ namespace SalesInput.Tests
             }
             finally
             {
-                Close(form);
+                CloseSalesInput(form);
                 FormTestSupport.Sql(Cleanup見積);
             }
         }
@@ -256,14 +210,14 @@ namespace SalesInput.Tests
         {
             Insert見積();
             FormTestSupport.Sql("update 請求先マスター set 税率 = '2' where 請求先no = 990401");
-            SalesInputForm form = Open();
+            SalesInputForm form = OpenSalesInput();
             try
             {
                 TextBox code = Get<TextBox>(form, "tbx_CustomerCode");
                 CustomComboBox billing = Get<CustomComboBox>(form, "cmb_Billing");
                 CustomDateTimePicker billingDate = Get<CustomDateTimePicker>(form, "dtp_BillingDate");
                 CustomDateTimePicker datePayment = Get<CustomDateTimePicker>(form, "dtp_DatePayment");
-                Action validate = () => typeof(Control).GetMethod("OnValidating", Private).Invoke(code, new object[] { new CancelEventArgs() });
+                Action validate = () => Call(code, "OnValidating", new CancelEventArgs());
                 Get<CustomDateTimePicker>(form, "dtp_DocumentDate").Value = new DateTime(2023, 1, 10);
 
                 code.Text = "T990401";
@@ -288,14 +242,15 @@ namespace SalesInput.Tests
             }
             finally
             {
-                Close(form);
+                CloseSalesInput(form);
                 FormTestSupport.Sql(Cleanup見積);
             }
         }
 
         /// <summary>
-        /// 請求日(setBillingDate): 締日0は伝票日付、締日1以前(締日1の当日を含む)は当月の締日1(月に無い日は末日)、締日1後で締日2なしは翌月の締日1、
-        /// 締日2前は当月の締日2、締日2以後(当日を含む)は翌月の早い方の締日。締日1なしはメッセージで請求日を変えない
+        /// 請求日(setBillingDate): 締日0は伝票日付、締日1以前(締日1の当日を含む)は当月の締日1(月に無い日は末日。checkCutoffDate の規則で、
+        /// 入金予定日の回収日も同じ)、締日1後で締日2なしは翌月の締日1、締日2前は当月の締日2、締日2以後(当日を含む)は翌月の早い方の締日
+        /// (締日1が大きい・小さいの両方)。締日1なしはメッセージで請求日を変えない
         /// </summary>
         [Theory]
         [InlineData("2013-01-25", 0, null, "2013-01-25")]
@@ -326,14 +281,14 @@ namespace SalesInput.Tests
 
         /// <summary>
         /// 入金予定日(setDatePayment): 請求日の回収月数後(月に無い日は末日)。回収日0はその日、回収日があれば
-        /// その月の回収日(回収月数0で回収日を過ぎていれば翌月。当日はその日)、月に無い回収日は末日
+        /// その月の回収日(回収月数0で回収日を過ぎていれば翌月。当日はその日)。月に無い回収日が末日になるのは
+        /// 請求日と同じ checkCutoffDate の規則で、請求日のテストで確かめる
         /// </summary>
         [Theory]
         [InlineData("2013-01-31", 1, 0, "2013-02-28")]
         [InlineData("2013-01-20", 1, 10, "2013-02-10")]
         [InlineData("2013-01-25", 0, 25, "2013-01-25")]
         [InlineData("2013-01-20", 0, 10, "2013-02-10")]
-        [InlineData("2013-01-20", 1, 99, "2013-02-28")]
         public void 入金予定日_請求日と回収条件から(string billingDate, int months, int day, string expected)
         {
             FormTestSupport.UseProgramSettings();
@@ -355,19 +310,19 @@ namespace SalesInput.Tests
         #region 合計
 
         /// <summary>
-        /// 合計(setUnitPrice)の課税方法/税区分ごとの計算(顧客の選択前で端数切捨て、税率10%、明細 105円×1 を2行、値引30):
+        /// 合計(setUnitPrice)の課税方法/税区分ごとの計算(顧客の選択前で端数切捨て、税率10%、明細 105円×1 を2行(金額はどれも105)、値引30):
         /// 外税・明細ごとは明細ごとに税、外税・伝票ごとは合計に税、内税(課税方法2)は外税・明細ごとと同じ、
         /// 外税・内税と免税は単価を税込みとして合計欄は「-」
         /// </summary>
         [Theory]
-        [InlineData("1", "1", "105", @"\ 210", @"\ 20", @"\ 200")]
-        [InlineData("1", "2", "105", @"\ 210", @"\ 21", @"\ 201")]
-        [InlineData("2", "1", "105", @"\ 210", @"\ 20", @"\ 200")]
-        [InlineData("1", "3", "105", "-", @"\ 18", "-")]
-        [InlineData("3", "0", "105", "-", @"\ 18", "-")]
-        public void 合計_課税方法と税区分ごと(string taxationMethod, string taxCategory, string amount, string totalTax, string tax, string totalAmount)
+        [InlineData("1", "1", @"\ 210", @"\ 20", @"\ 200")]
+        [InlineData("1", "2", @"\ 210", @"\ 21", @"\ 201")]
+        [InlineData("2", "1", @"\ 210", @"\ 20", @"\ 200")]
+        [InlineData("1", "3", "-", @"\ 18", "-")]
+        [InlineData("3", "0", "-", @"\ 18", "-")]
+        public void 合計_課税方法と税区分ごと(string taxationMethod, string taxCategory, string totalTax, string tax, string totalAmount)
         {
-            SalesInputForm form = Open();
+            SalesInputForm form = OpenSalesInput();
             try
             {
                 Get<CustomComboBox>(form, "cmb_TaxationMethod").ItemSelect(taxationMethod);
@@ -375,21 +330,19 @@ namespace SalesInput.Tests
                 Get<TextBox>(form, "tbx_Discount").Text = "30";
                 for (int i = 0; i < 2; i++)
                 {
-                    SalesInputData line = new SalesInputData { ModelName = "明細" + i, Quantity = 1, UnitPrice = 105, UnitPriceTax = 105 };
-                    Call(form, "setGridData", line);
-                    Get<List<SalesInputData>>(form, "_SalesListDatas").Add(line);
+                    AddSalesLine(form, new SalesInputData { ModelName = "明細" + i, Quantity = 1, UnitPrice = 105, UnitPriceTax = 105 });
                 }
 
                 Assert.Empty(FormTestSupport.Run(() => Call(form, "setUnitPrice")));
 
-                Assert.Equal(amount, GridRow(form, 1, "clm_Amount")[0]);
+                Assert.Equal("105", GridRow(form, 1, "clm_Amount")[0]);
                 Assert.Equal(totalTax, Get<TextBox>(form, "tbx_TotalTax").Text);
                 Assert.Equal(tax, Get<TextBox>(form, "txb_Amount_Hidde").Text);
                 Assert.Equal(totalAmount, Get<TextBox>(form, "tbx_TotalAmount").Text);
             }
             finally
             {
-                Close(form);
+                CloseSalesInput(form);
             }
         }
 
