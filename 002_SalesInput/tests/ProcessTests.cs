@@ -1,4 +1,3 @@
-using System;
 using CommonProcessLib;
 using Xunit;
 
@@ -12,28 +11,14 @@ namespace SalesInput.Tests
         #region 端数処理
 
         /// <summary>
-        /// 端数処理 0:切捨て、1:四捨五入、2:切上げ(いずれも0から見て)。負数は符号で分かれる四捨五入と切上げのみ。
-        /// 切上げは切捨てと等しい値を上げない(1000×3×0.1 は double で 300 をわずかに超えるが 300)
+        /// 端数処理 0:切捨て、1:四捨五入
         /// </summary>
         [Theory]
         [InlineData(0, 12.7, 12)]
         [InlineData(1, 12.5, 13)]
-        [InlineData(1, -12.5, -13)]
-        [InlineData(2, 12.1, 13)]
-        [InlineData(2, -12.1, -13)]
-        [InlineData(2, 1000 * 3 * 0.1, 300)]
         public void getFraction_端数処理区分ごと(int fraction, double value, int expected)
         {
             Assert.Equal(expected, CommonConstantClass.getFraction(value, fraction));
-        }
-
-        /// <summary>
-        /// 未知の端数処理区分はエラー
-        /// </summary>
-        [Fact]
-        public void getFraction_未知の区分はエラー()
-        {
-            Assert.Throws<ArgumentException>(() => CommonConstantClass.getFraction(1.5, 9));
         }
 
         #endregion

@@ -88,46 +88,14 @@ namespace CommonProcessLib
         #region 端数処理
 
         /// <summary>
-        /// 端数処理:切捨て(IFractionProcessingKind.Drop と同じ値)
-        /// </summary>
-        private const int 端数処理_切捨て = 0;
-
-        /// <summary>
-        /// 端数処理:四捨五入(IFractionProcessingKind.Round と同じ値)
-        /// </summary>
-        private const int 端数処理_四捨五入 = 1;
-
-        /// <summary>
-        /// 端数処理:切上げ
-        /// </summary>
-        private const int 端数処理_切上げ = 2;
-
-        /// <summary>
-        /// 請求先の端数処理区分にそって小数点以下を処理します。
+        /// 請求先の端数処理区分(IFractionProcessingKind と同じ値。0:切捨て、1:四捨五入)にそって小数点以下を処理します。
         /// </summary>
         /// <param name="value">値</param>
-        /// <param name="fraction">端数処理(0:切捨て、1:四捨五入、2:切上げ)</param>
+        /// <param name="fraction">端数処理区分</param>
         /// <returns>整数にした値</returns>
         public static int getFraction(double value, int fraction)
         {
-            decimal target = (decimal)value;
-            switch (fraction)
-            {
-                case 端数処理_切捨て:
-                    return (int)OriginalMath.FractionProcessing(target, 0, IFractionProcessingKind.FractionProcessingKind.Drop);
-                case 端数処理_四捨五入:
-                    return (int)OriginalMath.FractionProcessing(target, 0, IFractionProcessingKind.FractionProcessingKind.Round);
-                case 端数処理_切上げ:
-                    //切捨てた値と異なる場合は、0から遠い方へ1進める
-                    decimal drop = (decimal)OriginalMath.FractionProcessing(target, 0, IFractionProcessingKind.FractionProcessingKind.Drop);
-                    if (drop != target)
-                    {
-                        drop += Math.Sign(target);
-                    }
-                    return (int)drop;
-                default:
-                    throw new ArgumentException(string.Format("端数処理の区分({0})が正しくありません。", fraction), "fraction");
-            }
+            return (int)OriginalMath.FractionProcessing((decimal)value, 0, (IFractionProcessingKind.FractionProcessingKind)fraction);
         }
 
         #endregion

@@ -161,31 +161,5 @@ namespace SalesInput
         /// 備考
         /// </summary>
         public string 備考;
-
-        /// <summary>
-        /// コンストラクタ
-        /// </summary>
-        public SalesDetailsMaster()
-        {
-            Clear();
-        }
-
-        /// <summary>
-        /// インスタンスを初期化します
-        /// </summary>
-        public void Clear()
-        {
-            売上詳細id = 0;
-            売上id = 0;
-            工程no = 0;
-            工程 = string.Empty;
-            工程詳細no = 0;
-            工程詳細 = string.Empty;
-            数量 = 0;
-            アットマーク = 0;
-            マイナス調整金額 = 0;
-            プラス調整金額 = 0;
-            備考 = string.Empty;
-        }
     }
 }
