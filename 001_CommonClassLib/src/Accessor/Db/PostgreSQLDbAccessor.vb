@@ -84,14 +84,14 @@ Namespace Accessor.Db
         ''' パラメータをリストの位置でマーカー(:parameterN、または位置指定の ?)に設定したコマンドを生成します。
         ''' </summary>
         Private Function CreateCommand(ByVal sql As String, ByVal parameters As List(Of FieldValueType)) As NpgsqlCommand
-            '位置指定の ? は先頭から順に :parameterN へ置き換える
-            Dim marker As Integer = -1
-            sql = System.Text.RegularExpressions.Regex.Replace(sql, "\?", Function(m)
-                                                                                marker += 1
-                                                                                Return ":parameter" & marker
-                                                                            End Function)
             Dim command As New NpgsqlCommand(sql, connection)
             If Not parameters Is Nothing Then
+                '位置指定の ? は先頭から順に :parameterN へ置き換える
+                Dim marker As Integer = -1
+                command.CommandText = System.Text.RegularExpressions.Regex.Replace(sql, "\?", Function(m)
+                                                                                                    marker += 1
+                                                                                                    Return ":parameter" & marker
+                                                                                                End Function)
                 For index As Integer = 0 To parameters.Count - 1
                     command.Parameters.AddWithValue("parameter" & index, If(parameters(index).value, DBNull.Value))
                 Next
