@@ -101,12 +101,6 @@ namespace DatType.InstructionsNumber
             InstructionsNumber = string.Empty;
             Memo = string.Empty;
             Discount = string.Empty;
-            DocumentDate = null;
-            BillingDate = null;
-            DatePayment = null;
-            Billing = 0;
-            RegistrationStatus = null;
-            sendStatus = null;
             salesListDatas = new List<SalesInputData>();
         }
         #endregion

@@ -21,17 +21,5 @@ namespace DatType.MasterCustomerReg
         /// </summary>
         public string Address2;
         #endregion
-
-        #region コンストラクタ
-        /// <summary>
-        /// コンストラクタ
-        /// </summary>
-        public BillingMasterData()
-        {
-            PostCode = string.Empty;
-            Address1 = string.Empty;
-            Address2 = string.Empty;
-        }
-        #endregion
     }
 }

@@ -58,12 +58,6 @@ namespace DatType.MasterCustomerReg
         /// </summary>
         public MasterCustomerRegData()
         {
-            CutoffDate1 = null;
-            CutoffDate2 = null;
-            Fraction = null;
-            DateRecoveryMonths = null;
-            DateRecoveryDay = null;
-            TaxationMethod = 0;
             TaxCategory = string.Empty;
             PrivateVoucher = string.Empty;
             Title = string.Empty;

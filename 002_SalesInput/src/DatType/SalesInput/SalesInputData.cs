@@ -90,38 +90,20 @@ namespace DatType.SalesInput
         #region コンストラクタ
         /// <summary>
         /// コンストラクタ
+        /// 文字列は比較（Equals）に使われるため空文字で初期化します
         /// </summary>
         public SalesInputData()
         {
-            Clear();
+            MoreContent = string.Empty;
+            InstructionsNo = string.Empty;
+            ModelName = string.Empty;
+            Remarks = string.Empty;
+            ProcessName = string.Empty;
+            ProcessMoreName = string.Empty;
         }
         #endregion
 
         #region 関数
-        /// <summary>
-        /// インスタンスを初期化します
-        /// 文字列は比較（Equals）に使われるため空文字で初期化します
-        /// </summary>
-        public void Clear()
-        {
-            SlipNum = 0;
-            MoreContent = string.Empty;
-            MoreNum = null;
-            InstructionsNo = string.Empty;
-            ModelName = string.Empty;
-            Quantity = null;
-            Unit = 0;
-            UnitPrice = null;
-            UnitPriceTax = null;
-            UnitPriceDol = null;
-            Amount = 0;
-            Remarks = string.Empty;
-            ProcessName = string.Empty;
-            RevenueItemId = 0;
-            ProcessDetailsNo = 0;
-            ProcessMoreName = string.Empty;
-        }
-
         /// <summary>
         /// 複製を作成します
         /// メンバーは値型と文字列（不変）のみのため、メンバーごとの複製で元データと独立します
