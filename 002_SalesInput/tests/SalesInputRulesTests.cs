@@ -28,13 +28,13 @@ namespace SalesInput.Tests
 
         private const string Cleanup見積 =
             "delete from 顧客マスター where 顧客id = 990401;" +
-            "delete from 請求先マスター where 請求先no = 990401;" +
+            "delete from 請求先マスター where 請求先no in (990400, 990401);" +
             "delete from 顧客請求先組合せマスター where 顧客id = 990401;" +
             "delete from 社員マスター where 社員id = 990401;" +
             "delete from 売上項目マスター where 売上項目id = 990401;" +
             "delete from 見積管理テーブル where 見積番号 like 'E9904%';" +
             "delete from 見積明細テーブル where 見積番号 like 'E9904%';" +
-            "delete from 業務マスター where 指示書no = 'S990401'";
+            "delete from 業務マスター where 指示書no like 'S9904%'";
 
         /// <summary>
         /// 見積 E990401(2行)、E990402(1行)は顧客 990401・請求先 990401(締日20、1か月後の10日回収、外税・明細ごと)・営業 990401。
@@ -57,7 +57,8 @@ namespace SalesInput.Tests
                 " ('E990401', 'チラシ', 2, 1, 1000, 990401, 'A4'), ('E990401', '封筒', 3, 2, 20, 990401, null)," +
                 " ('E990402', 'ポスター', 1, 1, 505, 990401, null)," +
                 " ('E990403', '他社', 1, 1, 1, 990401, null), ('E990404', '他請求先', 1, 1, 1, 990401, null)",
-                "insert into 業務マスター (指示書no, 見積書no, 担当者id, 売上連絡用メモ) values ('S990401', 'E990401', 990401, '急ぎ')");
+                "insert into 業務マスター (指示書no, 見積書no, 見積書1no, 担当者id, 売上連絡用メモ) values" +
+                " ('S990401', 'E990401', 'Q990401', 990401, '急ぎ'), ('S990402', 'E990402', 'Q990402', 990401, null)");
         }
 
         #endregion
@@ -66,12 +67,14 @@ namespace SalesInput.Tests
 
         /// <summary>
         /// J4b: 見積番号(改行区切り)の読込で、明細、顧客、請求先、営業担当、伝票日付からの請求日・入金予定日、
-        /// 明細ごとの外税の合計が入る
+        /// 見積の請求先(顧客の最初の請求先 990400 ではない)の税区分、明細ごとの外税の合計が入る
         /// </summary>
         [Fact]
         public void 見積番号読込_明細と顧客請求先営業担当日付が入る()
         {
             Insert見積();
+            FormTestSupport.Sql("insert into 請求先マスター (請求先no, 請求先名, 締日1, 回収予定月数, 回収予定日数, 端数処理, 課税方法, 税率, 敬称)" +
+                " values (990400, '伝票ごと請求先', '20', 1, 10, 0, 1, '2', 1)", "insert into 顧客請求先組合せマスター values (990401, 990400)");
             SalesInputForm form = OpenSalesInput();
             try
             {
@@ -87,6 +90,7 @@ namespace SalesInput.Tests
                 Assert.Equal("営業 一郎", Get<CustomComboBox>(form, "cmb_Sales").SelectedItem.Name);
                 Assert.Equal(new DateTime(2023, 2, 20), Get<CustomDateTimePicker>(form, "dtp_BillingDate").Value);
                 Assert.Equal(new DateTime(2023, 3, 10), Get<CustomDateTimePicker>(form, "dtp_DatePayment").Value);
+                Assert.Equal("1", Get<CustomComboBox>(form, "cmb_TaxCategory").SelectedItem.Id);
 
                 Assert.Equal(3, Get<List<SalesInputData>>(form, "_SalesListDatas").Count);
                 Assert.Equal(new[] { "チラシ,A4", "2", "1000", "2000" }, GridRow(form, 0, "clm_ModelName", "clm_Quantity", "clm_UnitPrice", "clm_Amount"));
@@ -105,8 +109,8 @@ namespace SalesInput.Tests
         }
 
         /// <summary>
-        /// J4c: 指示書番号の読込で、業務マスターの見積書の明細(指示書番号付き)と顧客・請求先・営業担当・日付、
-        /// 売上連絡用メモが入る
+        /// J4c: 指示書番号(2件)の読込で、業務マスターの見積書の明細(指示書番号付き)と顧客・請求先・営業担当・日付、
+        /// 売上連絡用メモ、見積番号と見積書1no のすべてが入る
         /// </summary>
         [Fact]
         public void 指示書番号読込_指示書の見積の明細と顧客請求先が入る()
@@ -116,7 +120,7 @@ namespace SalesInput.Tests
             try
             {
                 Get<CustomDateTimePicker>(form, "dtp_DocumentDate").Value = new DateTime(2023, 1, 10);
-                Get<TextBox>(form, "lbx_InstructionsNumber").Text = "S990401";
+                Get<TextBox>(form, "lbx_InstructionsNumber").Text = "S990401\r\nS990402";
 
                 Assert.Empty(FormTestSupport.Run(() => Get<Button>(form, "btn_InstructionsNumber").PerformClick()));
 
@@ -126,10 +130,12 @@ namespace SalesInput.Tests
                 Assert.Equal(new DateTime(2023, 1, 20), Get<CustomDateTimePicker>(form, "dtp_BillingDate").Value);
                 Assert.Equal(new DateTime(2023, 2, 10), Get<CustomDateTimePicker>(form, "dtp_DatePayment").Value);
                 Assert.Contains("急ぎ", Get<TextBox>(form, "txb_ProcessMemo").Text);
-                Assert.Equal(2, Get<List<SalesInputData>>(form, "_SalesListDatas").Count);
+                Assert.Equal(new[] { "E990401", "E990402", "Q990401", "Q990402" },
+                    Get<TextBox>(form, "txb_CostQuoteNo").Lines.Where(l => l != "").OrderBy(l => l));
+                Assert.Equal(3, Get<List<SalesInputData>>(form, "_SalesListDatas").Count);
                 Assert.Equal(new[] { "S990401", "チラシ,A4", "2000" }, GridRow(form, 0, "clm_InstructionsNumber", "clm_ModelName", "clm_Amount"));
                 Assert.Equal(new[] { "S990401", "封筒", "60" }, GridRow(form, 1, "clm_InstructionsNumber", "clm_ModelName", "clm_Amount"));
-                Assert.Equal(@"\ 2,266", Get<TextBox>(form, "tbx_TotalAmount").Text);
+                Assert.Equal(@"\ 2,821", Get<TextBox>(form, "tbx_TotalAmount").Text);
             }
             finally
             {

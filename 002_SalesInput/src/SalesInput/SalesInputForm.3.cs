@@ -178,7 +178,7 @@ namespace SalesInput
                     {
                         estimateNum += row["見積番号"].ToString();
                         estimateNum += Environment.NewLine;
-                        costQuoteNo = estimateNum;
+                        costQuoteNo += row["見積番号"].ToString() + Environment.NewLine;
                     }
 
                     costQuoteNo = this.setDataRowData(row, "見積書1no", costQuoteNo);
@@ -257,6 +257,8 @@ namespace SalesInput
 
                         _instructionsNumberData.DatePayment = this.setDatePayment(_MasterCustomerRegData);
                         this.label12.ForeColor = beforeColor;
+
+                        setTaxCategoryANDTaxationMethod();
                     }
                 }
 

@@ -170,6 +170,8 @@ namespace CommonControlsLib.Controls
             {
                 base.Format = DateTimePickerFormat.Custom;
                 base.CustomFormat = NullCustomFormat;
+                //Mono は書式の変更だけでは再描画しない
+                Invalidate();
                 return;
             }
 
@@ -182,6 +184,7 @@ namespace CommonControlsLib.Controls
                 base.CustomFormat = _customFormat;
             }
             base.Format = _format;
+            Invalidate();
         }
 
         /// <summary>
