@@ -28,7 +28,7 @@ namespace SalesInput.Tests
 
         private const string Cleanup見積 =
             "delete from 顧客マスター where 顧客id = 990401;" +
-            "delete from 請求先マスター where 請求先no in (990400, 990401);" +
+            "delete from 請求先マスター where 請求先no in (990400, 990401, 990402);" +
             "delete from 顧客請求先組合せマスター where 顧客id = 990401;" +
             "delete from 社員マスター where 社員id = 990401;" +
             "delete from 売上項目マスター where 売上項目id = 990401;" +
@@ -38,7 +38,8 @@ namespace SalesInput.Tests
 
         /// <summary>
         /// 見積 E990401(2行)、E990402(1行)は顧客 990401・請求先 990401(締日20、1か月後の10日回収、外税・明細ごと)・営業 990401。
-        /// E990403 は顧客違い、E990404 は請求先違い。指示書 S990401 は見積 E990401 に結び付く
+        /// E990403 は顧客違い、E990404 は請求先違い、E990405 は請求先なし。指示書 S990401 は見積 E990401 に、
+        /// S990402(売上連絡用メモに S990401 を含む)は E990402 に結び付く
         /// </summary>
         private static void Insert見積()
         {
@@ -52,13 +53,14 @@ namespace SalesInput.Tests
                 "insert into 売上項目マスター (売上項目id, 工程no, 工程名, 工程詳細no, 工程詳細名) values (990401, 1, '印刷', 2, '製版')",
                 "insert into 見積管理テーブル (見積番号, 顧客id, 請求先no, 営業担当者) values" +
                 " ('E990401', 990401, 990401, 990401), ('E990402', 990401, 990401, 990401)," +
-                " ('E990403', 990402, 990401, 990401), ('E990404', 990401, 990402, 990401)",
+                " ('E990403', 990402, 990401, 990401), ('E990404', 990401, 990402, 990401), ('E990405', 990401, null, 990401)",
                 "insert into 見積明細テーブル (見積番号, 品名, 数量, 単位, 単価, 詳細, 詳細名称) values" +
                 " ('E990401', 'チラシ', 2, 1, 1000, 990401, 'A4'), ('E990401', '封筒', 3, 2, 20, 990401, null)," +
                 " ('E990402', 'ポスター', 1, 1, 505, 990401, null)," +
-                " ('E990403', '他社', 1, 1, 1, 990401, null), ('E990404', '他請求先', 1, 1, 1, 990401, null)",
+                " ('E990403', '他社', 1, 1, 1, 990401, null), ('E990404', '他請求先', 1, 1, 1, 990401, null)," +
+                " ('E990405', '請求先なし', 1, 1, 1, 990401, null)",
                 "insert into 業務マスター (指示書no, 見積書no, 見積書1no, 担当者id, 売上連絡用メモ) values" +
-                " ('S990401', 'E990401', 'Q990401', 990401, '急ぎ'), ('S990402', 'E990402', 'Q990402', 990401, null)");
+                " ('S990401', 'E990401', 'Q990401', 990401, '急ぎ'), ('S990402', 'E990402', 'Q990402', 990401, 'S990401と同梱')");
         }
 
         #endregion
@@ -109,7 +111,7 @@ namespace SalesInput.Tests
         }
 
         /// <summary>
-        /// J4c: 指示書番号(2件)の読込で、業務マスターの見積書の明細(指示書番号付き)と顧客・請求先・営業担当・日付、
+        /// J4c: 指示書番号(2件)の読込で、業務マスターの見積書の明細(メモに書かれた指示書番号の明細も指示書番号付き)と顧客・請求先・営業担当・日付、
         /// 売上連絡用メモ、見積番号と見積書1no のすべてが入る
         /// </summary>
         [Fact]
@@ -203,19 +205,57 @@ namespace SalesInput.Tests
             }
         }
 
+        /// <summary>
+        /// 請求先のない見積の読込後、請求日・入金予定日の自動ボタンと日付の確定(空にした入金予定日も)は
+        /// エラーにならず、読込んだ日付がないため変更として強調しない
+        /// </summary>
+        [Fact]
+        public void 請求先なしの見積読込後_日付の自動と確定で強調しない()
+        {
+            Insert見積();
+            SalesInputForm form = OpenSalesInput();
+            try
+            {
+                CustomDateTimePicker billingDate = Get<CustomDateTimePicker>(form, "dtp_BillingDate");
+                CustomDateTimePicker datePayment = Get<CustomDateTimePicker>(form, "dtp_DatePayment");
+                Get<TextBox>(form, "tbx_EstimateNum").Text = "E990405";
+                Assert.Empty(FormTestSupport.Run(() => Get<Button>(form, "btn_EstimateNum").PerformClick()));
+                Assert.Equal("990401", Get<CustomComboBox>(form, "cmb_Billing").SelectedItem.Id);
+
+                Assert.Empty(FormTestSupport.Run(() =>
+                {
+                    Get<Button>(form, "btn_CutoffDateAuto").PerformClick();
+                    Get<Button>(form, "btn_DatePaymentAuto").PerformClick();
+                    Call(billingDate, "OnValidated", EventArgs.Empty);
+                    datePayment.Value = null;
+                    Call(datePayment, "OnValidated", EventArgs.Empty);
+                }));
+                Assert.NotNull(billingDate.Value);
+                Assert.Equal(System.Drawing.Color.Black, Get<Label>(form, "label11").ForeColor);
+                Assert.Equal(System.Drawing.Color.Black, Get<Label>(form, "label12").ForeColor);
+            }
+            finally
+            {
+                CloseSalesInput(form);
+                FormTestSupport.Sql(Cleanup見積);
+            }
+        }
+
         #endregion
 
         #region 顧客コード・請求日・入金予定日
 
         /// <summary>
         /// J4d: 顧客コードを入力すると顧客、請求先(空欄と顧客の請求先)、請求先の締日・回収条件からの日付、税区分・課税方法が入り、
-        /// 該当しないコードでは顧客・請求先・日付が空になる
+        /// 入力した請求先NOの請求先が選ばれ(顧客コードと同じ請求先NOではなく)、該当しないコードでは顧客・請求先・日付が空になる
         /// </summary>
         [Fact]
         public void 顧客コード入力_請求先と日付と税が入り該当なしは空になる()
         {
             Insert見積();
-            FormTestSupport.Sql("update 請求先マスター set 税率 = '2' where 請求先no = 990401");
+            FormTestSupport.Sql("update 請求先マスター set 税率 = '2' where 請求先no = 990401", "update 顧客マスター set 得意先コード = '990402' where 顧客id = 990401",
+                "insert into 請求先マスター (請求先no, 請求先名, 締日1, 回収予定月数, 回収予定日数, 端数処理, 課税方法, 税率, 敬称)" +
+                " values (990402, '第二請求先', '20', 1, 10, 0, 1, '2', 1)", "insert into 顧客請求先組合せマスター values (990401, 990402)");
             SalesInputForm form = OpenSalesInput();
             try
             {
@@ -226,16 +266,19 @@ namespace SalesInput.Tests
                 Action validate = () => Call(code, "OnValidating", new CancelEventArgs());
                 Get<CustomDateTimePicker>(form, "dtp_DocumentDate").Value = new DateTime(2023, 1, 10);
 
-                code.Text = "T990401";
+                code.Text = "990402";
                 Assert.Empty(FormTestSupport.Run(validate));
                 Assert.Equal("見積商事", Get<CustomComboBox>(form, "cmb_CustomerName").SelectedItem.Name);
-                Assert.Equal(new[] { "0", "990401" }, billing.Items.Cast<CustomComboBoxItemType>().Select(i => i.Id));
+                Assert.Equal(new[] { "0", "990401", "990402" }, billing.Items.Cast<CustomComboBoxItemType>().Select(i => i.Id));
                 Assert.Equal("990401", billing.SelectedItem.Id);
                 Assert.Equal("990401", Get<TextBox>(form, "txb_Billing").Text);
                 Assert.Equal(new DateTime(2023, 1, 20), billingDate.Value);
                 Assert.Equal(new DateTime(2023, 2, 10), datePayment.Value);
                 Assert.Equal("2", Get<CustomComboBox>(form, "cmb_TaxCategory").SelectedItem.Id);
                 Assert.Equal("1", Get<CustomComboBox>(form, "cmb_TaxationMethod").SelectedItem.Id);
+
+                Assert.Empty(FormTestSupport.Run(() => Call(Get<TextBox>(form, "txb_Billing"), "OnValidating", new CancelEventArgs())));
+                Assert.Equal("990401", billing.SelectedItem.Id);
 
                 code.Text = "T999999";
                 Assert.Empty(FormTestSupport.Run(validate));
@@ -345,6 +388,73 @@ namespace SalesInput.Tests
                 Assert.Equal(totalTax, Get<TextBox>(form, "tbx_TotalTax").Text);
                 Assert.Equal(tax, Get<TextBox>(form, "txb_Amount_Hidde").Text);
                 Assert.Equal(totalAmount, Get<TextBox>(form, "tbx_TotalAmount").Text);
+            }
+            finally
+            {
+                CloseSalesInput(form);
+            }
+        }
+
+        /// <summary>
+        /// 為替レートは入力した単価に掛ける: 押し直しても重ねて掛けず、換算後に入力し直した単価はその単価から換算する
+        /// </summary>
+        [Fact]
+        public void 合計_為替レートの押し直しと単価の入力し直し()
+        {
+            SalesInputForm form = OpenSalesInput();
+            try
+            {
+                DataGridView grid = Get<DataGridView>(form, "grid");
+                Get<CustomComboBox>(form, "cmb_TaxationMethod").ItemSelect("1");
+                Get<CustomComboBox>(form, "cmb_TaxCategory").ItemSelect("1");
+                SalesInputData line = new SalesInputData { ModelName = "輸入品", Quantity = 1, UnitPrice = 10, UnitPriceTax = 11 };
+                AddSalesLine(form, line);
+                Get<TextBox>(form, "tbx_Rate").Text = "100";
+                Button rate = Get<Button>(form, "btn_Rate");
+
+                Assert.Empty(FormTestSupport.Run(() =>
+                {
+                    rate.PerformClick();
+                    rate.PerformClick();
+                }));
+                Assert.Equal(new double?[] { 1000, 10 }, new[] { line.UnitPrice, line.UnitPriceDol });
+
+                Assert.Empty(FormTestSupport.Run(() =>
+                {
+                    grid.CurrentCell = grid.Rows[0].Cells["clm_UnitPrice"];
+                    grid.BeginEdit(false);
+                    grid.EditingControl.Text = "20";
+                    grid.EndEdit();
+                    rate.PerformClick();
+                }));
+                Assert.Equal(new double?[] { 2000, 20 }, new[] { line.UnitPrice, line.UnitPriceDol });
+                Assert.Equal(@"\ 2,200", Get<TextBox>(form, "tbx_TotalAmount").Text);
+            }
+            finally
+            {
+                CloseSalesInput(form);
+            }
+        }
+
+        /// <summary>
+        /// 請求先の端数処理が読めなかった(空の)ときも、単価を税込みとする合計(課税方法3)は顧客なしと同じく計算する
+        /// </summary>
+        [Fact]
+        public void 合計_端数処理のない請求先で税込単価()
+        {
+            SalesInputForm form = OpenSalesInput();
+            try
+            {
+                Get<CustomComboBox>(form, "cmb_TaxationMethod").ItemSelect("3");
+                Get<CustomComboBox>(form, "cmb_TaxCategory").ItemSelect("0");
+                Set(form, "_MasterCustomerRegData", new MasterCustomerRegData { CutoffDate1 = 20, DateRecoveryMonths = 1, DateRecoveryDay = 10 });
+                Get<CustomDateTimePicker>(form, "dtp_BillingDate").Value = DateTime.Today;
+                AddSalesLine(form, new SalesInputData { ModelName = "明細", Quantity = 1, UnitPrice = 105, UnitPriceTax = 105 });
+
+                Assert.Empty(FormTestSupport.Run(() => Call(form, "setUnitPrice")));
+
+                Assert.Equal("105", GridRow(form, 0, "clm_Amount")[0]);
+                Assert.Equal(@"\ 9", Get<TextBox>(form, "txb_Amount_Hidde").Text);
             }
             finally
             {

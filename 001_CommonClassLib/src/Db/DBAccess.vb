@@ -80,8 +80,8 @@ Namespace Db
         ''' </summary>
         ''' <returns></returns>
         Public Function isTransaction() As Boolean
-            ' Reports whether Transaction has been called on this instance, because Commit and
-            ' Rollback leave _tran in place.
+            ' Reports whether a transaction begun by Transaction is still open; Commit and
+            ' Rollback end it.
             Dim result As Boolean = False
 
             If Not _tran Is Nothing Then
@@ -94,13 +94,16 @@ Namespace Db
         End Function
 
         Public Sub Commit()
-            ' Throws NullReferenceException if Transaction has not been called first.
+            ' Throws NullReferenceException if no transaction is open: Transaction has not been
+            ' called, or the transaction has already been committed or rolled back.
             _tran.Commit()
+            _tran = Nothing
         End Sub
 
         Public Sub Rollback()
-            ' Has the same precondition as Commit: Transaction must have been called.
+            ' Has the same precondition as Commit: a transaction must be open.
             _tran.Rollback()
+            _tran = Nothing
         End Sub
 
         ''' <summary>
@@ -2864,6 +2867,7 @@ Namespace Db
 
                 '実行 
                 oRet = oCmd.ExecuteNonQuery()
+                result = True
 
             Catch ex As Exception
 
@@ -2894,6 +2898,7 @@ Namespace Db
 
                 '実行 
                 oRet = oCmd.ExecuteNonQuery()
+                result = True
 
             Catch ex As Exception
 
@@ -2924,6 +2929,7 @@ Namespace Db
 
                 '実行 
                 oRet = oCmd.ExecuteNonQuery()
+                result = True
 
             Catch ex As Exception
 
@@ -3144,6 +3150,7 @@ Namespace Db
 
                 '実行 
                 oRet = oCmd.ExecuteNonQuery()
+                result = True
 
             Catch ex As Exception
 
@@ -3173,6 +3180,7 @@ Namespace Db
 
                 '実行 
                 oRet = oCmd.ExecuteNonQuery()
+                result = True
 
             Catch ex As Exception
 
@@ -3264,6 +3272,7 @@ Namespace Db
 
                 '実行 
                 oRet = oCmd.ExecuteNonQuery()
+                result = True
 
             Catch ex As Exception
 
@@ -3293,6 +3302,7 @@ Namespace Db
 
                 '実行 
                 oRet = oCmd.ExecuteNonQuery()
+                result = True
 
             Catch ex As Exception
 

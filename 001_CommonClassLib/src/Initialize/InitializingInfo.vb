@@ -221,9 +221,9 @@ Public Class InitializingInfo
     Protected Overridable Overloads Function GetValue(ByVal aSectionName As String _
             , ByVal aKeyName As String, ByVal aType As Type, ByVal aIndispensability As Boolean _
             , ByVal aIncludeOfPath As Boolean, ByVal aIncludeOfFile As Boolean, ByVal aMinValue As Integer, ByVal aMaxValue As Integer) As Object
-        ' The API truncates values to 127 characters, since capacity 128 includes the terminating
-        ' null.
-        Dim buff As New StringBuilder(128)
+        ' The API truncates values to the capacity less the terminating null, so the buffer holds
+        ' the longest path or URL a setting can give.
+        Dim buff As New StringBuilder(32767)
         ' The default text separates a missing key from an empty one; a key literally set to this
         ' text is also treated as missing.
         GetPrivateProfileString(aSectionName, aKeyName, "[Not Found]", buff, buff.Capacity, TargetINIFile)

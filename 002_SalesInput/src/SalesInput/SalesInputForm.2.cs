@@ -128,7 +128,6 @@ namespace SalesInput
                     if (item.Id.Equals(txb_Billing.Text))
                     {
                         cmb_Billing.ItemSelect(item.Id);
-                        cmb_Billing.ItemSelect(tbx_CustomerCode.Text);
                         isMatchingValue = true;
 
                         getBillingData(int.Parse(item.Id));
@@ -494,10 +493,9 @@ namespace SalesInput
 
                 if (_isInstructionsNumber)
                 {
-                    // An empty date in the instruction or the picker makes .Value throw
-                    // InvalidOperationException, which the catch shows.
-                    DateTime val = _instructionsNumberData.BillingDate.Value;
-                    if (val.CompareTo(dtp_BillingDate.Value.Value)!= 0)
+                    // With no date in the instruction the picker is shown as unchanged.
+                    DateTime? val = _instructionsNumberData.BillingDate;
+                    if (val != null && val != dtp_BillingDate.Value)
                     {
                         label11.ForeColor = changeColor;
                     }
@@ -520,8 +518,8 @@ namespace SalesInput
 
             if (_isInstructionsNumber)
             {
-                DateTime val = _instructionsNumberData.DatePayment.Value;
-                if (val.CompareTo(dtp_DatePayment.Value.Value) != 0)
+                DateTime? val = _instructionsNumberData.DatePayment;
+                if (val != null && val != dtp_DatePayment.Value)
                 {
                     label12.ForeColor = changeColor;
                 }

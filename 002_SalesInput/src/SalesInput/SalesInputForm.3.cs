@@ -232,6 +232,7 @@ namespace SalesInput
                     string errorMessage = "顧客に対して、請求先が登録されていません。" + Environment.NewLine + "顧客登録画面で請求先を登録してください";
                     this.ShowDefaultErrorMessageBox(errorMessage);
                     this.Close();
+                    return;
                 }
 
                 // 取得できた、請求先NOをセット
@@ -377,7 +378,7 @@ namespace SalesInput
 
                 string strInstructionsNo = "指示書no";
 
-                    if (drow.Table.Columns.Contains(strInstructionsNo) && processMemo.IndexOf(drow[strInstructionsNo].ToString()) == -1)
+                    if (drow.Table.Columns.Contains(strInstructionsNo))
                     {
                         SalesInputData.InstructionsNo = drow[strInstructionsNo].ToString();
                     }

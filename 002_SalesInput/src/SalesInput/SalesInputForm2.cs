@@ -62,6 +62,7 @@ namespace SalesInput
                 #region
                 if (e.Control is DataGridViewTextBoxEditingControl || e.Control is DataGridViewComboBoxEditingControl)
                 {
+                    grid.EditingControl.TextChanged -= new EventHandler(EditingControl_TextChanged);
                     grid.EditingControl.TextChanged += new EventHandler(EditingControl_TextChanged);
                 }
                 #endregion
@@ -375,6 +376,8 @@ namespace SalesInput
                 }
                 else if (name.Equals(clm_UnitPrice.Name))
                 {
+                    // An entered price is a price before the rate.
+                    data.UnitPriceDol = null;
                     // An empty unit price clears the line amount and recalculates the totals
                     // before returning.
                     if (grid.Rows[e.RowIndex].Cells[e.ColumnIndex].Value == null || string.IsNullOrEmpty(grid.Rows[e.RowIndex].Cells[e.ColumnIndex].Value.ToString()))
@@ -555,8 +558,8 @@ namespace SalesInput
                 setBillingDate(_MasterCustomerRegData);
                 if (_isInstructionsNumber)
                 {
-                    DateTime temp1 = (DateTime)_instructionsNumberData.BillingDate;
-                    if (temp1.CompareTo(dtp_BillingDate.Value.Value) != 0)
+                    DateTime? temp1 = _instructionsNumberData.BillingDate;
+                    if (temp1 != null && temp1 != dtp_BillingDate.Value)
                     {
                         label11.ForeColor = changeColor;
                     }
@@ -707,8 +710,8 @@ namespace SalesInput
                 setDatePayment(_MasterCustomerRegData);
                 if (_isInstructionsNumber)
                 {
-                    DateTime temp1 = (DateTime)_instructionsNumberData.DatePayment;
-                    if (temp1.CompareTo(dtp_DatePayment.Value.Value) != 0)
+                    DateTime? temp1 = _instructionsNumberData.DatePayment;
+                    if (temp1 != null && temp1 != dtp_DatePayment.Value)
                     {
                         label12.ForeColor = changeColor;
                     }
@@ -867,14 +870,14 @@ namespace SalesInput
                     amountResult = setFraction(_consumptionTaxTableData.getAmountTax(BeforeAmountTax) * (int)temp.Quantity);
                     sum = sum + setFraction(BeforeAmountTax * (int)temp.Quantity) - amountResult;
                     int fraction2 = 0;
-                    if (_MasterCustomerRegData != null)
+                    if (_MasterCustomerRegData != null && _MasterCustomerRegData.Fraction != null)
                     {
                         fraction2 = (int)_MasterCustomerRegData.Fraction;
                     }
                     else
                     {
-                        // When there is no customer, fraction code 1 is passed to getFraction
-                        // here, whereas setFraction truncates in that case.
+                        // When there is no customer, or no Fraction set, fraction code 1 is passed
+                        // to getFraction here, whereas setFraction truncates in that case.
                         fraction2 = 1;
                     }
                     AmountTax = CommonProcessLib.CommonConstantClass.getFraction(BeforeAmountTax * (int)temp.Quantity, fraction2);
@@ -884,7 +887,10 @@ namespace SalesInput
                 {
                     if (_isRate)
                     {
-                        temp.UnitPriceDol = temp.UnitPrice;
+                        // The rate always applies to the price as entered, kept in UnitPriceDol,
+                        // so pressing the rate button again does not apply it twice.
+                        temp.UnitPriceDol = temp.UnitPriceDol ?? temp.UnitPrice;
+                        temp.UnitPrice = temp.UnitPriceDol;
                     }
                     // The price is converted by the rate and truncated to two decimals before
                     // anything is multiplied, so every later figure uses the truncated price.

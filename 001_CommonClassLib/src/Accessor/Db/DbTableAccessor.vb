@@ -64,8 +64,7 @@ Namespace Accessor.Db
         ''' <returns></returns>
         ''' <remarks></remarks>
         Protected Function _getData() As List(Of T)
-            ' Returns what the controller holds from the last select that reached setData. A
-            ' subclass may hand the same controller to many instances.
+            ' Returns what the controller holds from the last select that reached setData.
             Return controler.getData()
         End Function
 
@@ -302,10 +301,16 @@ Namespace Accessor.Db
                 Dim paramList As New List(Of CommonClassLib.Types.Db.FieldValueType)
 
                 ' One value is added per key, in key order, so each value's list position equals
-                ' the number in its marker name.
+                ' the number in its marker name. Positional markers take values only for the keys
+                ' that wrote one.
                 If Not keyParameters Is Nothing Then
 
                     For Each param As CommonClassLib.Types.Db.KeyParamType In keyParameters
+
+                        ' IN, IS NULL and IS NOT NULL write no marker, so positional markers take no value for them.
+                        If placeHolder = "?" AndAlso (param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._IN OrElse param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._ISNULL OrElse param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._ISNOTNULL) Then
+                            Continue For
+                        End If
 
                         paramList.Add(New CommonClassLib.Types.Db.FieldValueType(param.keyField, param.value))
 
@@ -609,6 +614,14 @@ Namespace Accessor.Db
 
                             sql.AppendFormat(" AND ""{0}"" in ({1})", param.keyField.Name, param.value)
 
+                        ElseIf param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._ISNULL Then
+
+                            sql.AppendFormat(" AND ""{0}"" is NULL", param.keyField.Name)
+
+                        ElseIf param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._ISNOTNULL Then
+
+                            sql.AppendFormat(" AND ""{0}"" is not NULL", param.keyField.Name)
+
                         Else
 
                             Dim condition As String = " "
@@ -664,7 +677,8 @@ Namespace Accessor.Db
                 Dim paramList As New List(Of CommonClassLib.Types.Db.FieldValueType)
 
                 ' Values go in SET order first, then in key order, skipping oid exactly as the SET
-                ' loop does. That way each list position equals its marker number.
+                ' loop does. That way each list position equals its marker number, and positional
+                ' markers get the values of the keys that wrote one.
                 If Not updateFields Is Nothing Then
 
                     For Each f As CommonClassLib.Types.Db.FieldValueType In updateFields
@@ -683,6 +697,11 @@ Namespace Accessor.Db
                 If Not keyParameters Is Nothing Then
 
                     For Each param As CommonClassLib.Types.Db.KeyParamType In keyParameters
+
+                        ' IN, IS NULL and IS NOT NULL write no marker, so positional markers take no value for them.
+                        If placeHolder = "?" AndAlso (param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._IN OrElse param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._ISNULL OrElse param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._ISNOTNULL) Then
+                            Continue For
+                        End If
 
                         paramList.Add(New CommonClassLib.Types.Db.FieldValueType(param.keyField, param.value))
 
@@ -755,6 +774,14 @@ Namespace Accessor.Db
 
                             sql.AppendFormat(" AND ""{0}"" in ({1})", param.keyField.Name, param.value)
 
+                        ElseIf param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._ISNULL Then
+
+                            sql.AppendFormat(" AND ""{0}"" is NULL", param.keyField.Name)
+
+                        ElseIf param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._ISNOTNULL Then
+
+                            sql.AppendFormat(" AND ""{0}"" is not NULL", param.keyField.Name)
+
                         Else
 
                             Dim condition As String = " "
@@ -811,10 +838,16 @@ Namespace Accessor.Db
                 'クエリーパラメータの設定
                 Dim paramList As New List(Of CommonClassLib.Types.Db.FieldValueType)
 
-                ' Values are added in key order so they line up with the marker numbers above.
+                ' Values are added in key order so they line up with the marker numbers above, or,
+                ' for positional markers, with the markers written.
                 If Not keyParameters Is Nothing Then
 
                     For Each param As CommonClassLib.Types.Db.KeyParamType In keyParameters
+
+                        ' IN, IS NULL and IS NOT NULL write no marker, so positional markers take no value for them.
+                        If placeHolder = "?" AndAlso (param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._IN OrElse param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._ISNULL OrElse param.conditionPattern = CommonClassLib.Types.Db.KeyParamType.ConditionPatterns._ISNOTNULL) Then
+                            Continue For
+                        End If
 
                         paramList.Add(New CommonClassLib.Types.Db.FieldValueType(param.keyField, param.value))
 

@@ -44,13 +44,14 @@ Namespace Accessor.Log
             Dim arrFiles() As String = IO.Directory.GetFiles(myFilePath, "*.log")
             ' A new Date is the minimum value, so the first .log file found always replaces it.
             Dim DirectoryModifyDate As New Date
+            Dim fileNo As Integer
             For Each aFileFulePath As String In arrFiles
-                ' The most recently accessed .log file becomes the current file. Its base name
-                ' must parse as an integer, for example 3.log gives 3, or CInt throws. With no
-                ' .log files the number stays 0.
-                If (DirectoryModifyDate < IO.Directory.GetLastAccessTime(aFileFulePath)) Then
+                ' The most recently accessed numbered .log file becomes the current file, for
+                ' example 3.log gives 3. Files whose base name is not a number are passed over.
+                ' With no numbered .log files the number stays 0.
+                If (Integer.TryParse(IO.Path.GetFileNameWithoutExtension(aFileFulePath), fileNo) AndAlso DirectoryModifyDate < IO.Directory.GetLastAccessTime(aFileFulePath)) Then
                     DirectoryModifyDate = IO.Directory.GetLastAccessTime(aFileFulePath)
-                    myLastFileNo = CInt(IO.Path.GetFileNameWithoutExtension(aFileFulePath))
+                    myLastFileNo = fileNo
                 End If
             Next
         End Sub
@@ -77,10 +78,10 @@ Namespace Accessor.Log
                     IO.File.WriteAllText(myFilePath & "1.log", aMessage)
                     myLastFileNo = 1
                 Else
-                    ' The size check counts the message in Shift_JIS bytes. For example, with a
-                    ' limit of 1000, a file of 990 bytes and a 20-byte message, 1010 exceeds the
-                    ' limit and the message moves to the next file.
-                    If (myMaxFileSize < (System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(aMessage) + myLogFileInfo.Length)) Then
+                    ' The size check counts the message in UTF-8 bytes, as it is written. For
+                    ' example, with a limit of 1000, a file of 990 bytes and a 20-byte message,
+                    ' 1010 exceeds the limit and the message moves to the next file.
+                    If (myMaxFileSize < (System.Text.Encoding.UTF8.GetByteCount(aMessage) + myLogFileInfo.Length)) Then
                         ' File numbers cycle from 1 to myMaxFileNo. After the last file they wrap
                         ' to 1, and WriteAllText discards that file's old contents.
                         If (myMaxFileNo > myLastFileNo) Then

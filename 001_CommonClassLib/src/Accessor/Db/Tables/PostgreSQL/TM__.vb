@@ -21,14 +21,12 @@ Namespace Accessor.Db.Tables.PostgreSQL
         '/// <remarks></remarks>
         Private Const TARGET_TABLE_NAME As String = "顧客マスター"
 
-        Private Shared DATASET_CONTROLER As IDataSetControler(Of Types.Db.Tables.PostgreSQL.顧客マスターTableDataSetType) = New 顧客マスターDataSetControler()
-
         '/// <summary>
         '/// コンストラクタ
         '/// </summary>
         '/// <param name="accessor"></param>
         Public Sub New(ByVal accessor As PostgreSQLDbAccessor)
-            MyBase.New(accessor, 顧客マスターTableAccessor.DATASET_CONTROLER, 顧客マスターTableAccessor.TARGET_TABLE_NAME)
+            MyBase.New(accessor, New 顧客マスターDataSetControler(), 顧客マスターTableAccessor.TARGET_TABLE_NAME)
         End Sub
 
         Public Function getData() As List(Of Types.Db.Tables.PostgreSQL.顧客マスターTableDataSetType)

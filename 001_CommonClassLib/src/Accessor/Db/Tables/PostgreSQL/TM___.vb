@@ -21,14 +21,12 @@ Namespace Accessor.Db.Tables.PostgreSQL
         '/// <remarks></remarks>
         Private Const TARGET_TABLE_NAME As String = "集計日マスター"
 
-        Private Shared DATASET_CONTROLER As IDataSetControler(Of Types.Db.Tables.PostgreSQL.集計日マスターTableDataSetType) = New 集計日マスターDataSetControler()
-
         '/// <summary>
         '/// コンストラクタ
         '/// </summary>
         '/// <param name="accessor"></param>
         Public Sub New(ByVal accessor As PostgreSQLDbAccessor)
-            MyBase.New(accessor, 集計日マスターTableAccessor.DATASET_CONTROLER, 集計日マスターTableAccessor.TARGET_TABLE_NAME)
+            MyBase.New(accessor, New 集計日マスターDataSetControler(), 集計日マスターTableAccessor.TARGET_TABLE_NAME)
         End Sub
 
         Public Function getData() As List(Of Types.Db.Tables.PostgreSQL.集計日マスターTableDataSetType)

@@ -21,17 +21,12 @@ Namespace Accessor.Db.Tables.PostgreSQL
         '/// <remarks></remarks>
         Private Const TARGET_TABLE_NAME As String = "顧客ランクマスター"
 
-        ''' <summary>
-        ''' A single controller instance is shared by all accessors of this table.
-        ''' </summary>
-        Private Shared DATASET_CONTROLER As IDataSetControler(Of Types.Db.Tables.PostgreSQL.顧客ランクマスターTableDataSetType) = New 顧客ランクマスターDataSetControler()
-
         '/// <summary>
         '/// コンストラクタ
         '/// </summary>
         '/// <param name="accessor"></param>
         Public Sub New(ByVal accessor As PostgreSQLDbAccessor)
-            MyBase.New(accessor, 顧客ランクマスターTableAccessor.DATASET_CONTROLER, 顧客ランクマスターTableAccessor.TARGET_TABLE_NAME)
+            MyBase.New(accessor, New 顧客ランクマスターDataSetControler(), 顧客ランクマスターTableAccessor.TARGET_TABLE_NAME)
         End Sub
 
         Public Function getData() As List(Of Types.Db.Tables.PostgreSQL.顧客ランクマスターTableDataSetType)

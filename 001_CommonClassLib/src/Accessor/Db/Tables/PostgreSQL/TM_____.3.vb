@@ -20,14 +20,12 @@ Namespace Accessor.Db.Tables.PostgreSQL
         '/// <remarks></remarks>
         Private Const TARGET_TABLE_NAME As String = "顧客担当者マスター"
 
-        Private Shared DATASET_CONTROLER As IDataSetControler(Of Types.Db.Tables.PostgreSQL.顧客担当者マスターTableDataSetType) = New 顧客担当者マスターDataSetControler()
-
         '/// <summary>
         '/// コンストラクタ
         '/// </summary>
         '/// <param name="accessor"></param>
         Public Sub New(ByVal accessor As PostgreSQLDbAccessor)
-            MyBase.New(accessor, 顧客担当者マスターTableAccessor.DATASET_CONTROLER, 顧客担当者マスターTableAccessor.TARGET_TABLE_NAME)
+            MyBase.New(accessor, New 顧客担当者マスターDataSetControler(), 顧客担当者マスターTableAccessor.TARGET_TABLE_NAME)
         End Sub
 
         Public Function getData() As List(Of Types.Db.Tables.PostgreSQL.顧客担当者マスターTableDataSetType)

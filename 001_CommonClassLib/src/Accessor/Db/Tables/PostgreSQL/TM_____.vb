@@ -21,12 +21,6 @@ Namespace Accessor.Db.Tables.PostgreSQL
         '/// <remarks></remarks>
         Private Const TARGET_TABLE_NAME As String = "訪問ランクマスター"
 
-        ''' <summary>
-        ''' One shared controller instance serves every accessor of this table; it holds no
-        ''' per-instance state here.
-        ''' </summary>
-        Private Shared DATASET_CONTROLER As IDataSetControler(Of Types.Db.Tables.PostgreSQL.訪問ランクマスターTableDataSetType) = New 訪問ランクマスターDataSetControler()
-
         '/// <summary>
         '/// コンストラクタ
         '/// </summary>
@@ -34,7 +28,7 @@ Namespace Accessor.Db.Tables.PostgreSQL
         Public Sub New(ByVal accessor As PostgreSQLDbAccessor)
             ' The table name given to the base class must match the database table exactly,
             ' because the base class targets it.
-            MyBase.New(accessor, 訪問ランクマスターTableAccessor.DATASET_CONTROLER, 訪問ランクマスターTableAccessor.TARGET_TABLE_NAME)
+            MyBase.New(accessor, New 訪問ランクマスターDataSetControler(), 訪問ランクマスターTableAccessor.TARGET_TABLE_NAME)
         End Sub
 
         Public Function getData() As List(Of Types.Db.Tables.PostgreSQL.訪問ランクマスターTableDataSetType)

@@ -15,12 +15,6 @@ Namespace Accessor.Db.Tables.PostgreSQL
         ''' <remarks></remarks>
         Private Const TARGET_TABLE_NAME As String = "システム情報マスター"
 
-        ''' <summary>
-        ''' DataSetControler
-        ''' </summary>
-        ''' <remarks></remarks>
-        Private Shared DATASET_CONTROLER As IDataSetControler(Of Types.Db.Tables.PostgreSQL.システム情報マスターTableDataSetType) = New システム情報マスターDataSetControler()
-
 
 #End Region
 
@@ -34,9 +28,8 @@ Namespace Accessor.Db.Tables.PostgreSQL
         ''' <remarks></remarks>
         Public Sub New(accessor As PostgreSQLDbAccessor)
 
-            ' Every instance receives the one Shared DATASET_CONTROLER. A select through any
-            ' instance replaces the rows that all other instances read through getData.
-            MyBase.New(accessor, DATASET_CONTROLER, TARGET_TABLE_NAME)
+            ' Each instance gets its own controller, so getData returns the rows of its own select.
+            MyBase.New(accessor, New システム情報マスターDataSetControler(), TARGET_TABLE_NAME)
 
         End Sub
 
@@ -148,7 +141,7 @@ Namespace Accessor.Db.Tables.PostgreSQL
     End Class
 
     ''' <summary>
-    ''' Only one instance is created, in the Shared field of システム情報マスターTableAccessor.
+    ''' Each システム情報マスターTableAccessor creates its own instance.
     ''' </summary>
     Friend Class システム情報マスターDataSetControler
         Inherits DataSetControler(Of Types.Db.Tables.PostgreSQL.システム情報マスターTableDataSetType)
