@@ -1,5 +1,5 @@
 ''' <summary>
-''' L1 DBAccess のクエリ
+''' DBAccess のクエリ
 ''' </summary>
 <Collection("Settings")>
 Public Class DbAccessTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' L4 OriginalMath / Formater の端数処理
+''' OriginalMath / Formater の端数処理
 ''' </summary>
 Public Class FractionProcessingTests
 

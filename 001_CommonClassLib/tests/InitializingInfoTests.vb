@@ -1,5 +1,5 @@
 ''' <summary>
-''' L3 設定ファイルの読み込み
+''' 設定ファイルの読み込み
 ''' </summary>
 <Collection("Settings")>
 Public Class InitializingInfoTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' L2 テーブルアクセサ(Globals.Accessor の PostgreSQLDbAccessor 経由)
+''' テーブルアクセサ(Globals.Accessor の PostgreSQLDbAccessor 経由)
 ''' </summary>
 <Collection("Settings")>
 Public Class TableAccessorTests

@@ -15,7 +15,7 @@ using static SalesInput.Tests.FormTestSupport;
 namespace SalesInput.Tests
 {
     /// <summary>
-    /// PayMaster の起動(J1)とメイン画面(J2)のテスト。表示が必要です(xvfb-run -a)。
+    /// PayMaster の起動とメイン画面のテスト。表示が必要です(xvfb-run -a)。
     /// </summary>
     [Collection(FormTestSupport.Globals)]
     public class PayMasterTests
@@ -72,7 +72,7 @@ namespace SalesInput.Tests
         }
 
         /// <summary>
-        /// J1: 社員Noの引数なしは「ログイン画面から起動して下さい。」で終了、登録済みの社員Noは
+        /// 社員Noの引数なしは「ログイン画面から起動して下さい。」で終了、登録済みの社員Noは
         /// LoginUserData.StaffData に読んでメイン画面を開き、未登録の社員Noはメッセージで終了する
         /// </summary>
         [Fact]
@@ -101,7 +101,7 @@ namespace SalesInput.Tests
         }
 
         /// <summary>
-        /// J2: メイン画面のボタンで売上入力と入金金額突合せを開く。CM モードではメイン画面と入金金額突合せが
+        /// メイン画面のボタンで売上入力と入金金額突合せを開く。CM モードではメイン画面と入金金額突合せが
         /// CM の背景色になる
         /// </summary>
         [Theory]

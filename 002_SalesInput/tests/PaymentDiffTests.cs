@@ -12,7 +12,7 @@ using static SalesInput.Tests.FormTestSupport;
 namespace SalesInput.Tests
 {
     /// <summary>
-    /// 入金金額突合せ(J3)のテスト。表示が必要です(xvfb-run -a)。
+    /// 入金金額突合せのテスト。表示が必要です(xvfb-run -a)。
     /// </summary>
     [Collection(FormTestSupport.Globals)]
     public class PaymentDiffTests
@@ -21,7 +21,7 @@ namespace SalesInput.Tests
         private const int 請求先B = 990302;
 
         /// <summary>
-        /// J3: 出力で保存先を指定すると、期間と請求先(C3～C5)、請求先ごとの入金予定(送付対象のみ、期間内、
+        /// 出力で保存先を指定すると、期間と請求先(C3～C5)、請求先ごとの入金予定(送付対象のみ、期間内、
         /// 請求日ごとに明細の税込み金額を合計)と入金(同日・同備考を合計)を9行目から B～J 列に書いた .xls ができる
         /// </summary>
         [Fact]

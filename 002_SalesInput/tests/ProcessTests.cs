@@ -4,7 +4,7 @@ using Xunit;
 namespace SalesInput.Tests
 {
     /// <summary>
-    /// CommonProcessLib(端数処理、LeftB)のテスト。社員情報の取得(StaffInfo.GetData)は起動のテスト(J1)が確かめる
+    /// CommonProcessLib(端数処理、LeftB)のテスト。社員情報の取得(StaffInfo.GetData)は起動のテストが確かめる
     /// </summary>
     public class ProcessTests
     {
