@@ -23,7 +23,7 @@ Namespace Db
         ''' </summary>
         Protected _con As NpgsqlConnection = Nothing                                           'DB接続
         ''' <summary>
-        ''' Set by Transaction and used only by Commit and Rollback. Nothing in this class sets it
+        ''' Set by Transaction, read by isTransaction, and used by Commit and Rollback, which set it
         ''' back to Nothing.
         ''' </summary>
         Protected _tran As NpgsqlTransaction = Nothing
@@ -741,7 +741,7 @@ Namespace Db
 
 #Region "Delete"
         ''' <summary>
-        ''' 売上詳細テーブルから削除します。
+        ''' 売上明細テーブルから削除します。
         ''' </summary>
         ''' <param name="伝票番号">伝票番号</param>
         ''' <param name="詳細番号">詳細番号</param>
@@ -816,8 +816,8 @@ Namespace Db
 
                 Dim sql As String = String.Empty
                 sql = sql & "Insert INTO 売上明細テーブル"
-                ' The column order matches the VALUES order below and the parameter order; keep
-                ' all three aligned.
+                ' The column order matches the VALUES order below, but not the parameter order:
+                ' 備考 comes last here. Keep the columns and VALUES aligned.
                 sql = sql & "( 伝票番号, 詳細番号, 品名, 詳細内容, 数量, 単位, 単価, 指示書no, 売上詳細id, 税込み単価, ドル単価, 備考 )"
                 sql = sql & " VALUES("
                 sql = sql & String.Format("{0}, ", 伝票番号)
@@ -4009,7 +4009,7 @@ Namespace Db
                 sql = sql & "Update" & System.Environment.NewLine
                 sql = sql & " 業務マスター" & System.Environment.NewLine
                 sql = sql & "set" & System.Environment.NewLine
-                ' 集計日 is written with the current culture's default date text, so PostgreSQL must
+                ' 集計日 is written with the current culture's default date-time text, so PostgreSQL must
                 ' be able to read that text.
                 sql = sql & String.Format(" 集計日= '{0}'", 集計日) & System.Environment.NewLine
                 ' Every row sharing this 集計用指示書no is updated.

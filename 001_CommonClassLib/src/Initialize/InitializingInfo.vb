@@ -144,8 +144,8 @@ Public Class InitializingInfo
             ' Not required, so an empty password is accepted, but the key must still exist.
             .Password = GetValue(sectionName, "Password", False, False, False)
         End With
-        ' Reads Globals.InitParam, not this instance, so it must be assigned and already hold a
-        ' host before Read runs, or this throws NullReferenceException.
+        ' Reads Globals.InitParam, not this instance, so it must be assigned before Read runs and
+        ' hold a host by this point, or this throws NullReferenceException.
         Dim p As InitializingInfo.PostgresDBType = Globals.InitParam.Postgres
         If (p.IpAddress.Equals("192.168.1.200") = False) Then
             ' Only the comparison uses p; the host appended is the one just read into this
@@ -191,10 +191,10 @@ Public Class InitializingInfo
             .QuotationListURL = GetValue(sectionName, "QuotationListURL", True, False, False)
             .DummyURL = GetValue(sectionName, "DummyURL", True, False, False)
         End With
-        Dim sectionName2 As String = "mode"
+        sectionName = "mode"
         With _mode
             ' Any non-empty text is accepted as the mode.
-            .AppMode = GetValue(sectionName2, "AppMode", True, False, False)
+            .AppMode = GetValue(sectionName, "AppMode", True, False, False)
         End With
 
     End Sub

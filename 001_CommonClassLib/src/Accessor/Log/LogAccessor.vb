@@ -42,15 +42,15 @@ Namespace Accessor.Log
             myMaxFileNo = aFileNo
             'ログファイルの場所をチェックする
             Dim arrFiles() As String = IO.Directory.GetFiles(myFilePath, "*.log")
-            ' A new Date is the minimum value, so the first .log file found always replaces it.
-            Dim DirectoryModifyDate As New Date
+            ' A new Date is the minimum value, so the first numbered .log file found always replaces it.
+            Dim LatestAccessTime As New Date
             Dim fileNo As Integer
             For Each aFileFulePath As String In arrFiles
                 ' The most recently accessed numbered .log file becomes the current file, for
                 ' example 3.log gives 3. Files whose base name is not a number are passed over.
                 ' With no numbered .log files the number stays 0.
-                If (Integer.TryParse(IO.Path.GetFileNameWithoutExtension(aFileFulePath), fileNo) AndAlso DirectoryModifyDate < IO.Directory.GetLastAccessTime(aFileFulePath)) Then
-                    DirectoryModifyDate = IO.Directory.GetLastAccessTime(aFileFulePath)
+                If (Integer.TryParse(IO.Path.GetFileNameWithoutExtension(aFileFulePath), fileNo) AndAlso LatestAccessTime < IO.Directory.GetLastAccessTime(aFileFulePath)) Then
+                    LatestAccessTime = IO.Directory.GetLastAccessTime(aFileFulePath)
                     myLastFileNo = fileNo
                 End If
             Next

@@ -36,44 +36,44 @@ Public MustInherit Class [DataSet] : Implements Tables.ITableDataSet
 #Disable Warning BC42016 ' 暗黙的な型変換 object から string への変換です。
         ' valueField.Name must match a column of the row, or the lookup throws.
         If valueField.Types = FieldType.fieldTypes._CHARACTER Then
-            Dim aryString As String = Nothing
+            Dim stringValue As String = Nothing
             ' Non-string column values are converted to String.
-            If Not valueSet.IsNull(valueField.Name) Then aryString = CType(valueSet.Item(valueField.Name), String)
-            ret = aryString
+            If Not valueSet.IsNull(valueField.Name) Then stringValue = CType(valueSet.Item(valueField.Name), String)
+            ret = stringValue
         ElseIf valueField.Types = FieldType.fieldTypes._INTEGER Then
 #Enable Warning BC42016 ' 暗黙的な型変換 object から string への変換です。
-            Dim aryInteger As Nullable(Of Integer) = Nothing
+            Dim integerValue As Nullable(Of Integer) = Nothing
             ' Goes through Decimal so any numeric column works; CInt rounds halves to even (2.5
             ' gives 2, 3.5 gives 4) and throws outside the Integer range.
-            If Not valueSet.IsNull(valueField.Name) Then aryInteger = CInt(CDec(valueSet.Item(valueField.Name)))
-            ret = aryInteger
+            If Not valueSet.IsNull(valueField.Name) Then integerValue = CInt(CDec(valueSet.Item(valueField.Name)))
+            ret = integerValue
         ElseIf valueField.Types = FieldType.fieldTypes._BIG_INTEGER Then
-            Dim aryBigInteger As Nullable(Of Long) = Nothing
+            Dim bigIntegerValue As Nullable(Of Long) = Nothing
             ' Same Decimal conversion as above; throws outside the Long range.
-            If Not valueSet.IsNull(valueField.Name) Then aryBigInteger = CLng(CDec(valueSet.Item(valueField.Name)))
-            ret = aryBigInteger
+            If Not valueSet.IsNull(valueField.Name) Then bigIntegerValue = CLng(CDec(valueSet.Item(valueField.Name)))
+            ret = bigIntegerValue
         ElseIf valueField.Types = FieldType.fieldTypes._DOUBLE Then
-            Dim aryDouble As Nullable(Of Double) = Nothing
+            Dim doubleValue As Nullable(Of Double) = Nothing
             ' Passing through Decimal means values beyond the Decimal range, or NaN, throw.
-            If Not valueSet.IsNull(valueField.Name) Then aryDouble = CDbl(CDec(valueSet.Item(valueField.Name)))
-            ret = aryDouble
+            If Not valueSet.IsNull(valueField.Name) Then doubleValue = CDbl(CDec(valueSet.Item(valueField.Name)))
+            ret = doubleValue
         ElseIf valueField.Types = FieldType.fieldTypes._DECIMAL Then
-            Dim aryDecimal As Nullable(Of Decimal) = Nothing
-            If Not valueSet.IsNull(valueField.Name) Then aryDecimal = CDec(valueSet.Item(valueField.Name))
-            ret = aryDecimal
+            Dim decimalValue As Nullable(Of Decimal) = Nothing
+            If Not valueSet.IsNull(valueField.Name) Then decimalValue = CDec(valueSet.Item(valueField.Name))
+            ret = decimalValue
         ElseIf valueField.Types = FieldType.fieldTypes._DATE Then
-            Dim aryDate As Nullable(Of Date) = Nothing
+            Dim dateValue As Nullable(Of Date) = Nothing
             ' DATE and TIMESTAMP both map to Date.
-            If Not valueSet.IsNull(valueField.Name) Then aryDate = CType(valueSet.Item(valueField.Name), Date)
-            ret = aryDate
+            If Not valueSet.IsNull(valueField.Name) Then dateValue = CType(valueSet.Item(valueField.Name), Date)
+            ret = dateValue
         ElseIf valueField.Types = FieldType.fieldTypes._TIMESTAMP Then
-            Dim aryTimeStamp As Nullable(Of Date) = Nothing
-            If Not valueSet.IsNull(valueField.Name) Then aryTimeStamp = CType(valueSet.Item(valueField.Name), Date)
-            ret = aryTimeStamp
+            Dim timeStampValue As Nullable(Of Date) = Nothing
+            If Not valueSet.IsNull(valueField.Name) Then timeStampValue = CType(valueSet.Item(valueField.Name), Date)
+            ret = timeStampValue
         ElseIf valueField.Types = FieldType.fieldTypes._BOOLEAN Then
-            Dim aryBoolean As Nullable(Of Boolean) = Nothing
-            If Not valueSet.IsNull(valueField.Name) Then aryBoolean = CType(valueSet.Item(valueField.Name), Boolean)
-            ret = aryBoolean
+            Dim booleanValue As Nullable(Of Boolean) = Nothing
+            If Not valueSet.IsNull(valueField.Name) Then booleanValue = CType(valueSet.Item(valueField.Name), Boolean)
+            ret = booleanValue
         Else
             ' A field type without a branch here throws a plain Exception, so each new type needs
             ' a branch.

@@ -3,7 +3,6 @@ Option Strict On
 Option Infer Off
 
 Imports CommonClassLib.Accessor.Db
-Imports CommonClassLib.DataControlLib
 
 Namespace Accessor.Db.Tables.PostgreSQL
 

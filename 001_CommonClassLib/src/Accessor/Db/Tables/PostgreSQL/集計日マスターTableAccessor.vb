@@ -3,7 +3,6 @@ Option Strict On
 Option Infer Off
 
 Imports CommonClassLib.Accessor.Db
-Imports CommonClassLib.DataControlLib
 
 Namespace Accessor.Db.Tables.PostgreSQL
 
@@ -74,8 +73,8 @@ Namespace Accessor.Db.Tables.PostgreSQL
             ' match. On an empty table MAX yields NULL, so no row matches. The table name is
             ' written out here rather than taken from TARGET_TABLE_NAME, so a rename must change
             ' both.
-            Dim whereOrders As String = """F/Y"" = (SELECT MAX(""F/Y"") FROM " & "集計日マスター" & ")"
-            Return MyBase.Select(whereOrders)
+            Dim whereString As String = """F/Y"" = (SELECT MAX(""F/Y"") FROM " & "集計日マスター" & ")"
+            Return MyBase.Select(whereString)
         End Function
 
         '/// <summary>
