@@ -24,66 +24,66 @@ namespace PaymentDiff
 
         private void InitializeComponent()
         {
-            this.groupBox1 = new System.Windows.Forms.GroupBox();
-            this.label2 = new System.Windows.Forms.Label();
-            this.label1 = new System.Windows.Forms.Label();
-            this.label3 = new System.Windows.Forms.Label();
+            this.grb_PaymentDate = new System.Windows.Forms.GroupBox();
+            this.lbl_EndDate = new System.Windows.Forms.Label();
+            this.lbl_StartDate = new System.Windows.Forms.Label();
+            this.lbl_Billing = new System.Windows.Forms.Label();
             this.btn_Output = new System.Windows.Forms.Button();
             this.btnBack = new System.Windows.Forms.Button();
             this.txt_DayDiff = new System.Windows.Forms.Label();
             this.grb_RegistrationStatus = new System.Windows.Forms.GroupBox();
             this.rbt_Dummy = new System.Windows.Forms.RadioButton();
             this.rbt_Real = new System.Windows.Forms.RadioButton();
-            this.groupBox2 = new System.Windows.Forms.GroupBox();
+            this.grb_SendTarget = new System.Windows.Forms.GroupBox();
             this.rbt_NoSend = new System.Windows.Forms.RadioButton();
             this.rbt_Send = new System.Windows.Forms.RadioButton();
             this.cmb_CustomersData = new CommonControlsLib.Controls.CustomComboBox();
             this.dtp_Start = new CommonControlsLib.Controls.CustomDateTimePicker();
             this.dtp_End = new CommonControlsLib.Controls.CustomDateTimePicker();
-            this.groupBox1.SuspendLayout();
+            this.grb_PaymentDate.SuspendLayout();
             this.grb_RegistrationStatus.SuspendLayout();
-            this.groupBox2.SuspendLayout();
+            this.grb_SendTarget.SuspendLayout();
             this.SuspendLayout();
             // 
-            // groupBox1
+            // grb_PaymentDate
             // 
-            this.groupBox1.Controls.Add(this.label2);
-            this.groupBox1.Controls.Add(this.label1);
-            this.groupBox1.Controls.Add(this.dtp_Start);
-            this.groupBox1.Controls.Add(this.dtp_End);
-            this.groupBox1.Location = new System.Drawing.Point(12, 12);
-            this.groupBox1.Name = "groupBox1";
-            this.groupBox1.Size = new System.Drawing.Size(263, 76);
-            this.groupBox1.TabIndex = 0;
-            this.groupBox1.TabStop = false;
-            this.groupBox1.Text = "検索入金日";
+            this.grb_PaymentDate.Controls.Add(this.lbl_EndDate);
+            this.grb_PaymentDate.Controls.Add(this.lbl_StartDate);
+            this.grb_PaymentDate.Controls.Add(this.dtp_Start);
+            this.grb_PaymentDate.Controls.Add(this.dtp_End);
+            this.grb_PaymentDate.Location = new System.Drawing.Point(12, 12);
+            this.grb_PaymentDate.Name = "grb_PaymentDate";
+            this.grb_PaymentDate.Size = new System.Drawing.Size(263, 76);
+            this.grb_PaymentDate.TabIndex = 0;
+            this.grb_PaymentDate.TabStop = false;
+            this.grb_PaymentDate.Text = "検索入金日";
             // 
-            // label2
+            // lbl_EndDate
             // 
-            this.label2.AutoSize = true;
-            this.label2.Location = new System.Drawing.Point(6, 48);
-            this.label2.Name = "label2";
-            this.label2.Size = new System.Drawing.Size(41, 12);
-            this.label2.TabIndex = 1;
-            this.label2.Text = "終了日";
+            this.lbl_EndDate.AutoSize = true;
+            this.lbl_EndDate.Location = new System.Drawing.Point(6, 48);
+            this.lbl_EndDate.Name = "lbl_EndDate";
+            this.lbl_EndDate.Size = new System.Drawing.Size(41, 12);
+            this.lbl_EndDate.TabIndex = 1;
+            this.lbl_EndDate.Text = "終了日";
             // 
-            // label1
+            // lbl_StartDate
             // 
-            this.label1.AutoSize = true;
-            this.label1.Location = new System.Drawing.Point(6, 23);
-            this.label1.Name = "label1";
-            this.label1.Size = new System.Drawing.Size(41, 12);
-            this.label1.TabIndex = 0;
-            this.label1.Text = "開始日";
+            this.lbl_StartDate.AutoSize = true;
+            this.lbl_StartDate.Location = new System.Drawing.Point(6, 23);
+            this.lbl_StartDate.Name = "lbl_StartDate";
+            this.lbl_StartDate.Size = new System.Drawing.Size(41, 12);
+            this.lbl_StartDate.TabIndex = 0;
+            this.lbl_StartDate.Text = "開始日";
             // 
-            // label3
+            // lbl_Billing
             // 
-            this.label3.Location = new System.Drawing.Point(16, 97);
-            this.label3.Name = "label3";
-            this.label3.Size = new System.Drawing.Size(77, 21);
-            this.label3.TabIndex = 1;
-            this.label3.Text = "請求先";
-            this.label3.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_Billing.Location = new System.Drawing.Point(16, 97);
+            this.lbl_Billing.Name = "lbl_Billing";
+            this.lbl_Billing.Size = new System.Drawing.Size(77, 21);
+            this.lbl_Billing.TabIndex = 1;
+            this.lbl_Billing.Text = "請求先";
+            this.lbl_Billing.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // btn_Output
             // 
@@ -149,16 +149,16 @@ namespace PaymentDiff
             this.rbt_Real.Text = "原価登録";
             this.rbt_Real.UseVisualStyleBackColor = true;
             // 
-            // groupBox2
+            // grb_SendTarget
             // 
-            this.groupBox2.Controls.Add(this.rbt_NoSend);
-            this.groupBox2.Controls.Add(this.rbt_Send);
-            this.groupBox2.Location = new System.Drawing.Point(12, 123);
-            this.groupBox2.Name = "groupBox2";
-            this.groupBox2.Size = new System.Drawing.Size(121, 42);
-            this.groupBox2.TabIndex = 3;
-            this.groupBox2.TabStop = false;
-            this.groupBox2.Text = "送付対象";
+            this.grb_SendTarget.Controls.Add(this.rbt_NoSend);
+            this.grb_SendTarget.Controls.Add(this.rbt_Send);
+            this.grb_SendTarget.Location = new System.Drawing.Point(12, 123);
+            this.grb_SendTarget.Name = "grb_SendTarget";
+            this.grb_SendTarget.Size = new System.Drawing.Size(121, 42);
+            this.grb_SendTarget.TabIndex = 3;
+            this.grb_SendTarget.TabStop = false;
+            this.grb_SendTarget.Text = "送付対象";
             // 
             // rbt_NoSend
             // 
@@ -236,13 +236,13 @@ namespace PaymentDiff
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.BackColor = System.Drawing.Color.LightBlue;
             this.ClientSize = new System.Drawing.Size(288, 211);
-            this.Controls.Add(this.groupBox2);
+            this.Controls.Add(this.grb_SendTarget);
             this.Controls.Add(this.txt_DayDiff);
             this.Controls.Add(this.btnBack);
-            this.Controls.Add(this.label3);
+            this.Controls.Add(this.lbl_Billing);
             this.Controls.Add(this.btn_Output);
             this.Controls.Add(this.cmb_CustomersData);
-            this.Controls.Add(this.groupBox1);
+            this.Controls.Add(this.grb_PaymentDate);
             this.Controls.Add(this.grb_RegistrationStatus);
             this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog;
             this.MaximizeBox = false;
@@ -251,12 +251,12 @@ namespace PaymentDiff
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
             this.Text = "入金金額突合せ";
             this.Load += new System.EventHandler(this.PaymentDiffForm_Load);
-            this.groupBox1.ResumeLayout(false);
-            this.groupBox1.PerformLayout();
+            this.grb_PaymentDate.ResumeLayout(false);
+            this.grb_PaymentDate.PerformLayout();
             this.grb_RegistrationStatus.ResumeLayout(false);
             this.grb_RegistrationStatus.PerformLayout();
-            this.groupBox2.ResumeLayout(false);
-            this.groupBox2.PerformLayout();
+            this.grb_SendTarget.ResumeLayout(false);
+            this.grb_SendTarget.PerformLayout();
             this.ResumeLayout(false);
             this.PerformLayout();
 
@@ -266,10 +266,10 @@ namespace PaymentDiff
 
         private CommonControlsLib.Controls.CustomDateTimePicker dtp_Start;
         private CommonControlsLib.Controls.CustomDateTimePicker dtp_End;
-        private System.Windows.Forms.GroupBox groupBox1;
-        private System.Windows.Forms.Label label1;
-        private System.Windows.Forms.Label label2;
-        private System.Windows.Forms.Label label3;
+        private System.Windows.Forms.GroupBox grb_PaymentDate;
+        private System.Windows.Forms.Label lbl_StartDate;
+        private System.Windows.Forms.Label lbl_EndDate;
+        private System.Windows.Forms.Label lbl_Billing;
         private System.Windows.Forms.Button btn_Output;
         private CommonControlsLib.Controls.CustomComboBox cmb_CustomersData;
         private System.Windows.Forms.Button btnBack;
@@ -277,7 +277,7 @@ namespace PaymentDiff
         private System.Windows.Forms.GroupBox grb_RegistrationStatus;
         private System.Windows.Forms.RadioButton rbt_Dummy;
         private System.Windows.Forms.RadioButton rbt_Real;
-        private System.Windows.Forms.GroupBox groupBox2;
+        private System.Windows.Forms.GroupBox grb_SendTarget;
         private System.Windows.Forms.RadioButton rbt_NoSend;
         private System.Windows.Forms.RadioButton rbt_Send;
     }

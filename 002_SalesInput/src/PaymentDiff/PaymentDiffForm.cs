@@ -79,8 +79,8 @@ namespace PaymentDiff
                 dba.Connect();
                 
                 CommonControlsLib.Controls.CustomComboBoxItemType ct;
-                DataRowCollection billingno = dba.Select請求先マスター();
-                foreach (DataRow dr in billingno)
+                DataRowCollection billingRows = dba.Select請求先マスター();
+                foreach (DataRow dr in billingRows)
                 {
                     ct = new CommonControlsLib.Controls.CustomComboBoxItemType(dr["請求先no"].ToString(),dr["請求先名"].ToString());
                     this.cmb_CustomersData.Items.Add(ct);
@@ -126,30 +126,30 @@ namespace PaymentDiff
                 dba = new DBAccess(Globals.InitParam);
                 dba.Connect();
 
-                int registration_status = 0;
+                int sendTarget = 0;
                 //送付対象確認
                 if (rbt_Send.Checked)
                 {
-                    registration_status = 1;
+                    sendTarget = 1;
                 }
                 else
                 {
-                   registration_status = 0;
+                   sendTarget = 0;
                 }
 
                 //指定日付間の指定請求先入金予定情報を取得
-                DataRowCollection collectionA = dba.Select入金予定情報(dtp_Start.Value.Value, dtp_End.Value.Value, int.Parse(cmb_CustomersData.SelectedItem.Id),
-                    registration_status);
+                DataRowCollection scheduledPaymentRows = dba.Select入金予定情報(dtp_Start.Value.Value, dtp_End.Value.Value, int.Parse(cmb_CustomersData.SelectedItem.Id),
+                    sendTarget);
 
                 //指定日付間の指定請求先入金情報を取得
-                DataRowCollection collectionB = dba.Select入金情報(dtp_Start.Value.Value, dtp_End.Value.Value, int.Parse(cmb_CustomersData.SelectedItem.Id));
+                DataRowCollection paymentRows = dba.Select入金情報(dtp_Start.Value.Value, dtp_End.Value.Value, int.Parse(cmb_CustomersData.SelectedItem.Id));
 
                 //検索結果を元に、出力用のデータを作成する
                 List<PaymentDiffData> diffDatas = new List<PaymentDiffData>();
 
                 PaymentDiffData diffData;
                 //入金予定情報から、売掛金リストを作成
-                foreach (DataRow dr in collectionA)
+                foreach (DataRow dr in scheduledPaymentRows)
                 {
                     diffData = null;
                     int cCode = (int)dr["請求先no"];
@@ -173,8 +173,8 @@ namespace PaymentDiff
                     diffData.add入金予定情報(dr);
                 }
 
-                //請求内容テーブルから、売掛金リストを作成
-                foreach (DataRow dr in collectionB)
+                //入金情報テーブルから、売掛金リストを作成
+                foreach (DataRow dr in paymentRows)
                 {
                     diffData = null;
                     int cCode = (int)dr["請求先no"];
