@@ -231,8 +231,8 @@ namespace SalesInput.Tests
                     Call(datePayment, "OnValidated", EventArgs.Empty);
                 }));
                 Assert.NotNull(billingDate.Value);
-                Assert.Equal(System.Drawing.Color.Black, Get<Label>(form, "label11").ForeColor);
-                Assert.Equal(System.Drawing.Color.Black, Get<Label>(form, "label12").ForeColor);
+                Assert.Equal(System.Drawing.Color.Black, Get<Label>(form, "lbl_BillingDate").ForeColor);
+                Assert.Equal(System.Drawing.Color.Black, Get<Label>(form, "lbl_DatePayment").ForeColor);
             }
             finally
             {

@@ -97,29 +97,29 @@ namespace SalesInput
             System.Windows.Forms.DataGridViewCellStyle dataGridViewCellStyle1 = new System.Windows.Forms.DataGridViewCellStyle();
             System.Windows.Forms.DataGridViewCellStyle dataGridViewCellStyle2 = new System.Windows.Forms.DataGridViewCellStyle();
             System.Windows.Forms.DataGridViewCellStyle dataGridViewCellStyle3 = new System.Windows.Forms.DataGridViewCellStyle();
-            this.label1 = new System.Windows.Forms.Label();
+            this.lbl_SlipNum = new System.Windows.Forms.Label();
             this.tbx_SlipNum = new System.Windows.Forms.TextBox();
-            this.label10 = new System.Windows.Forms.Label();
+            this.lbl_DocumentDate = new System.Windows.Forms.Label();
             this.dtp_DocumentDate = new CommonControlsLib.Controls.CustomDateTimePicker();
-            this.label4 = new System.Windows.Forms.Label();
+            this.lbl_Customer = new System.Windows.Forms.Label();
             this.tbx_CustomerCode = new System.Windows.Forms.TextBox();
             this.cmb_CustomerName = new CommonControlsLib.Controls.CustomComboBox();
-            this.label14 = new System.Windows.Forms.Label();
+            this.lbl_Billing = new System.Windows.Forms.Label();
             this.txb_Billing = new System.Windows.Forms.TextBox();
             this.cmb_Billing = new CommonControlsLib.Controls.CustomComboBox();
-            this.label11 = new System.Windows.Forms.Label();
+            this.lbl_BillingDate = new System.Windows.Forms.Label();
             this.dtp_BillingDate = new CommonControlsLib.Controls.CustomDateTimePicker();
             this.btn_CutoffDateAuto = new System.Windows.Forms.Button();
-            this.label12 = new System.Windows.Forms.Label();
+            this.lbl_DatePayment = new System.Windows.Forms.Label();
             this.dtp_DatePayment = new CommonControlsLib.Controls.CustomDateTimePicker();
             this.btn_DatePaymentAuto = new System.Windows.Forms.Button();
-            this.label5 = new System.Windows.Forms.Label();
+            this.lbl_Sales = new System.Windows.Forms.Label();
             this.cmb_Sales = new CommonControlsLib.Controls.CustomComboBox();
-            this.label16 = new System.Windows.Forms.Label();
+            this.lbl_TaxationMethod = new System.Windows.Forms.Label();
             this.cmb_TaxationMethod = new CommonControlsLib.Controls.CustomComboBox();
-            this.label13 = new System.Windows.Forms.Label();
+            this.lbl_TaxCategory = new System.Windows.Forms.Label();
             this.cmb_TaxCategory = new CommonControlsLib.Controls.CustomComboBox();
-            this.label18 = new System.Windows.Forms.Label();
+            this.lbl_Rate = new System.Windows.Forms.Label();
             this.tbx_Rate = new System.Windows.Forms.TextBox();
             this.btn_Rate = new System.Windows.Forms.Button();
             this.grb_RegistrationStatus = new System.Windows.Forms.GroupBox();
@@ -128,21 +128,21 @@ namespace SalesInput
             this.sendStatusBox = new System.Windows.Forms.GroupBox();
             this.rbt_NotSend = new System.Windows.Forms.RadioButton();
             this.rbt_Send = new System.Windows.Forms.RadioButton();
-            this.groupBox1 = new System.Windows.Forms.GroupBox();
+            this.grb_BillingConfirm = new System.Windows.Forms.GroupBox();
             this.rdb_NotConfirm = new System.Windows.Forms.RadioButton();
             this.rdb_Confirm = new System.Windows.Forms.RadioButton();
             this.grb_Currency = new System.Windows.Forms.GroupBox();
             this.rbn_Dol = new System.Windows.Forms.RadioButton();
             this.rbn_En = new System.Windows.Forms.RadioButton();
-            this.label6 = new System.Windows.Forms.Label();
+            this.lbl_EstimateNum = new System.Windows.Forms.Label();
             this.tbx_EstimateNum = new System.Windows.Forms.TextBox();
             this.btn_EstimateNum = new System.Windows.Forms.Button();
-            this.label7 = new System.Windows.Forms.Label();
+            this.lbl_InstructionsNumber = new System.Windows.Forms.Label();
             this.lbx_InstructionsNumber = new System.Windows.Forms.TextBox();
             this.btn_InstructionsNumber = new System.Windows.Forms.Button();
-            this.label19 = new System.Windows.Forms.Label();
+            this.lbl_CostQuoteNo = new System.Windows.Forms.Label();
             this.txb_CostQuoteNo = new System.Windows.Forms.TextBox();
-            this.label9 = new System.Windows.Forms.Label();
+            this.lbl_ProcessMemo = new System.Windows.Forms.Label();
             this.txb_ProcessMemo = new System.Windows.Forms.TextBox();
             this.grid = new System.Windows.Forms.DataGridView();
             this.clm_InstructionsNumber = new System.Windows.Forms.DataGridViewTextBoxColumn();
@@ -156,34 +156,34 @@ namespace SalesInput
             this.cms_gridMenu = new System.Windows.Forms.ContextMenuStrip(this.components);
             this.tsm_Copy = new System.Windows.Forms.ToolStripMenuItem();
             this.tsm_Paste = new System.Windows.Forms.ToolStripMenuItem();
-            this.label8 = new System.Windows.Forms.Label();
+            this.lbl_Memo = new System.Windows.Forms.Label();
             this.txb_Memo = new System.Windows.Forms.TextBox();
-            this.label17 = new System.Windows.Forms.Label();
+            this.lbl_Discount = new System.Windows.Forms.Label();
             this.tbx_Discount = new System.Windows.Forms.TextBox();
-            this.label2 = new System.Windows.Forms.Label();
+            this.lbl_Subtotal = new System.Windows.Forms.Label();
             this.tbx_TotalTax = new System.Windows.Forms.TextBox();
-            this.label3 = new System.Windows.Forms.Label();
+            this.lbl_ConsumptionTax = new System.Windows.Forms.Label();
             this.txb_Amount_Hidde = new System.Windows.Forms.TextBox();
-            this.label15 = new System.Windows.Forms.Label();
+            this.lbl_TotalAmount = new System.Windows.Forms.Label();
             this.tbx_TotalAmount = new System.Windows.Forms.TextBox();
-            this.button1 = new System.Windows.Forms.Button();
+            this.btn_Sample = new System.Windows.Forms.Button();
             this.btn_Entry = new System.Windows.Forms.Button();
             this.btn_Cancel = new System.Windows.Forms.Button();
             this.grb_RegistrationStatus.SuspendLayout();
             this.sendStatusBox.SuspendLayout();
-            this.groupBox1.SuspendLayout();
+            this.grb_BillingConfirm.SuspendLayout();
             this.grb_Currency.SuspendLayout();
             ((System.ComponentModel.ISupportInitialize)(this.grid)).BeginInit();
             this.SuspendLayout();
             // 
-            // label1
+            // lbl_SlipNum
             // 
-            this.label1.Location = new System.Drawing.Point(12, 12);
-            this.label1.Name = "label1";
-            this.label1.Size = new System.Drawing.Size(72, 21);
-            this.label1.TabIndex = 0;
-            this.label1.Text = "伝票番号";
-            this.label1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_SlipNum.Location = new System.Drawing.Point(12, 12);
+            this.lbl_SlipNum.Name = "lbl_SlipNum";
+            this.lbl_SlipNum.Size = new System.Drawing.Size(72, 21);
+            this.lbl_SlipNum.TabIndex = 0;
+            this.lbl_SlipNum.Text = "伝票番号";
+            this.lbl_SlipNum.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // tbx_SlipNum
             // 
@@ -195,14 +195,14 @@ namespace SalesInput
             this.tbx_SlipNum.TabIndex = 1;
             this.tbx_SlipNum.TabStop = false;
             // 
-            // label10
+            // lbl_DocumentDate
             // 
-            this.label10.Location = new System.Drawing.Point(212, 12);
-            this.label10.Name = "label10";
-            this.label10.Size = new System.Drawing.Size(72, 21);
-            this.label10.TabIndex = 2;
-            this.label10.Text = "伝票日付";
-            this.label10.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_DocumentDate.Location = new System.Drawing.Point(212, 12);
+            this.lbl_DocumentDate.Name = "lbl_DocumentDate";
+            this.lbl_DocumentDate.Size = new System.Drawing.Size(72, 21);
+            this.lbl_DocumentDate.TabIndex = 2;
+            this.lbl_DocumentDate.Text = "伝票日付";
+            this.lbl_DocumentDate.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // dtp_DocumentDate
             // 
@@ -218,14 +218,14 @@ namespace SalesInput
             this.dtp_DocumentDate.TabIndex = 3;
             this.dtp_DocumentDate.Validated += new System.EventHandler(this.dtp_DocumentDate_Validated);
             // 
-            // label4
+            // lbl_Customer
             // 
-            this.label4.Location = new System.Drawing.Point(12, 39);
-            this.label4.Name = "label4";
-            this.label4.Size = new System.Drawing.Size(72, 21);
-            this.label4.TabIndex = 4;
-            this.label4.Text = "顧客";
-            this.label4.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_Customer.Location = new System.Drawing.Point(12, 39);
+            this.lbl_Customer.Name = "lbl_Customer";
+            this.lbl_Customer.Size = new System.Drawing.Size(72, 21);
+            this.lbl_Customer.TabIndex = 4;
+            this.lbl_Customer.Text = "顧客";
+            this.lbl_Customer.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // tbx_CustomerCode
             // 
@@ -257,14 +257,14 @@ namespace SalesInput
             this.cmb_CustomerName.SelectionChangeCommitted += new System.EventHandler(this.cmb_CustomerName_SelectionChangeCommitted);
             this.cmb_CustomerName.SelectedValueChanged += new System.EventHandler(this.cmb_CustomerName_SelectedValueChanged);
             // 
-            // label14
+            // lbl_Billing
             // 
-            this.label14.Location = new System.Drawing.Point(12, 66);
-            this.label14.Name = "label14";
-            this.label14.Size = new System.Drawing.Size(72, 21);
-            this.label14.TabIndex = 7;
-            this.label14.Text = "請求先";
-            this.label14.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_Billing.Location = new System.Drawing.Point(12, 66);
+            this.lbl_Billing.Name = "lbl_Billing";
+            this.lbl_Billing.Size = new System.Drawing.Size(72, 21);
+            this.lbl_Billing.TabIndex = 7;
+            this.lbl_Billing.Text = "請求先";
+            this.lbl_Billing.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // txb_Billing
             // 
@@ -293,14 +293,14 @@ namespace SalesInput
             this.cmb_Billing.ValueMember = "Id";
             this.cmb_Billing.SelectionChangeCommitted += new System.EventHandler(this.cmb_Billing_SelectionChangeCommitted);
             // 
-            // label11
+            // lbl_BillingDate
             // 
-            this.label11.Location = new System.Drawing.Point(12, 93);
-            this.label11.Name = "label11";
-            this.label11.Size = new System.Drawing.Size(72, 21);
-            this.label11.TabIndex = 10;
-            this.label11.Text = "請求日";
-            this.label11.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_BillingDate.Location = new System.Drawing.Point(12, 93);
+            this.lbl_BillingDate.Name = "lbl_BillingDate";
+            this.lbl_BillingDate.Size = new System.Drawing.Size(72, 21);
+            this.lbl_BillingDate.TabIndex = 10;
+            this.lbl_BillingDate.Text = "請求日";
+            this.lbl_BillingDate.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // dtp_BillingDate
             // 
@@ -327,14 +327,14 @@ namespace SalesInput
             this.btn_CutoffDateAuto.UseVisualStyleBackColor = true;
             this.btn_CutoffDateAuto.Click += new System.EventHandler(this.btn_CutoffDateAuto_Click);
             // 
-            // label12
+            // lbl_DatePayment
             // 
-            this.label12.Location = new System.Drawing.Point(12, 120);
-            this.label12.Name = "label12";
-            this.label12.Size = new System.Drawing.Size(72, 21);
-            this.label12.TabIndex = 13;
-            this.label12.Text = "入金予定日";
-            this.label12.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_DatePayment.Location = new System.Drawing.Point(12, 120);
+            this.lbl_DatePayment.Name = "lbl_DatePayment";
+            this.lbl_DatePayment.Size = new System.Drawing.Size(72, 21);
+            this.lbl_DatePayment.TabIndex = 13;
+            this.lbl_DatePayment.Text = "入金予定日";
+            this.lbl_DatePayment.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // dtp_DatePayment
             // 
@@ -361,14 +361,14 @@ namespace SalesInput
             this.btn_DatePaymentAuto.UseVisualStyleBackColor = true;
             this.btn_DatePaymentAuto.Click += new System.EventHandler(this.btn_DatePaymentAuto_Click);
             // 
-            // label5
+            // lbl_Sales
             // 
-            this.label5.Location = new System.Drawing.Point(430, 12);
-            this.label5.Name = "label5";
-            this.label5.Size = new System.Drawing.Size(72, 21);
-            this.label5.TabIndex = 16;
-            this.label5.Text = "営業担当";
-            this.label5.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_Sales.Location = new System.Drawing.Point(430, 12);
+            this.lbl_Sales.Name = "lbl_Sales";
+            this.lbl_Sales.Size = new System.Drawing.Size(72, 21);
+            this.lbl_Sales.TabIndex = 16;
+            this.lbl_Sales.Text = "営業担当";
+            this.lbl_Sales.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // cmb_Sales
             // 
@@ -387,14 +387,14 @@ namespace SalesInput
             this.cmb_Sales.ValueMember = "Id";
             this.cmb_Sales.SelectionChangeCommitted += new System.EventHandler(this.cmb_Sales_SelectionChangeCommitted);
             // 
-            // label16
+            // lbl_TaxationMethod
             // 
-            this.label16.Location = new System.Drawing.Point(430, 39);
-            this.label16.Name = "label16";
-            this.label16.Size = new System.Drawing.Size(72, 21);
-            this.label16.TabIndex = 18;
-            this.label16.Text = "課税方法";
-            this.label16.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_TaxationMethod.Location = new System.Drawing.Point(430, 39);
+            this.lbl_TaxationMethod.Name = "lbl_TaxationMethod";
+            this.lbl_TaxationMethod.Size = new System.Drawing.Size(72, 21);
+            this.lbl_TaxationMethod.TabIndex = 18;
+            this.lbl_TaxationMethod.Text = "課税方法";
+            this.lbl_TaxationMethod.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // cmb_TaxationMethod
             // 
@@ -413,14 +413,14 @@ namespace SalesInput
             this.cmb_TaxationMethod.ValueMember = "Id";
             this.cmb_TaxationMethod.SelectionChangeCommitted += new System.EventHandler(this.cmb_TaxationMethod_SelectionChangeCommitted);
             // 
-            // label13
+            // lbl_TaxCategory
             // 
-            this.label13.Location = new System.Drawing.Point(430, 66);
-            this.label13.Name = "label13";
-            this.label13.Size = new System.Drawing.Size(72, 21);
-            this.label13.TabIndex = 20;
-            this.label13.Text = "税区分";
-            this.label13.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_TaxCategory.Location = new System.Drawing.Point(430, 66);
+            this.lbl_TaxCategory.Name = "lbl_TaxCategory";
+            this.lbl_TaxCategory.Size = new System.Drawing.Size(72, 21);
+            this.lbl_TaxCategory.TabIndex = 20;
+            this.lbl_TaxCategory.Text = "税区分";
+            this.lbl_TaxCategory.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // cmb_TaxCategory
             // 
@@ -439,14 +439,14 @@ namespace SalesInput
             this.cmb_TaxCategory.ValueMember = "Id";
             this.cmb_TaxCategory.SelectionChangeCommitted += new System.EventHandler(this.cmb_TaxCategory_SelectionChangeCommitted);
             // 
-            // label18
+            // lbl_Rate
             // 
-            this.label18.Location = new System.Drawing.Point(430, 93);
-            this.label18.Name = "label18";
-            this.label18.Size = new System.Drawing.Size(72, 21);
-            this.label18.TabIndex = 22;
-            this.label18.Text = "為替レート";
-            this.label18.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_Rate.Location = new System.Drawing.Point(430, 93);
+            this.lbl_Rate.Name = "lbl_Rate";
+            this.lbl_Rate.Size = new System.Drawing.Size(72, 21);
+            this.lbl_Rate.TabIndex = 22;
+            this.lbl_Rate.Text = "為替レート";
+            this.lbl_Rate.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // tbx_Rate
             // 
@@ -538,16 +538,16 @@ namespace SalesInput
             this.rbt_Send.UseVisualStyleBackColor = true;
             this.rbt_Send.CheckedChanged += new System.EventHandler(this.rbt_Send_CheckedChanged);
             // 
-            // groupBox1
+            // grb_BillingConfirm
             // 
-            this.groupBox1.Controls.Add(this.rdb_NotConfirm);
-            this.groupBox1.Controls.Add(this.rdb_Confirm);
-            this.groupBox1.Location = new System.Drawing.Point(720, 96);
-            this.groupBox1.Name = "groupBox1";
-            this.groupBox1.Size = new System.Drawing.Size(270, 42);
-            this.groupBox1.TabIndex = 27;
-            this.groupBox1.TabStop = false;
-            this.groupBox1.Text = "請求確認";
+            this.grb_BillingConfirm.Controls.Add(this.rdb_NotConfirm);
+            this.grb_BillingConfirm.Controls.Add(this.rdb_Confirm);
+            this.grb_BillingConfirm.Location = new System.Drawing.Point(720, 96);
+            this.grb_BillingConfirm.Name = "grb_BillingConfirm";
+            this.grb_BillingConfirm.Size = new System.Drawing.Size(270, 42);
+            this.grb_BillingConfirm.TabIndex = 27;
+            this.grb_BillingConfirm.TabStop = false;
+            this.grb_BillingConfirm.Text = "請求確認";
             // 
             // rdb_NotConfirm
             // 
@@ -607,14 +607,14 @@ namespace SalesInput
             this.rbn_En.UseVisualStyleBackColor = true;
             this.rbn_En.CheckedChanged += new System.EventHandler(this.rbn_En_CheckedChanged);
             // 
-            // label6
+            // lbl_EstimateNum
             // 
-            this.label6.Location = new System.Drawing.Point(12, 156);
-            this.label6.Name = "label6";
-            this.label6.Size = new System.Drawing.Size(72, 21);
-            this.label6.TabIndex = 29;
-            this.label6.Text = "見積番号";
-            this.label6.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_EstimateNum.Location = new System.Drawing.Point(12, 156);
+            this.lbl_EstimateNum.Name = "lbl_EstimateNum";
+            this.lbl_EstimateNum.Size = new System.Drawing.Size(72, 21);
+            this.lbl_EstimateNum.TabIndex = 29;
+            this.lbl_EstimateNum.Text = "見積番号";
+            this.lbl_EstimateNum.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // tbx_EstimateNum
             // 
@@ -637,14 +637,14 @@ namespace SalesInput
             this.btn_EstimateNum.UseVisualStyleBackColor = true;
             this.btn_EstimateNum.Click += new System.EventHandler(this.btn_EstimateNum_Click);
             // 
-            // label7
+            // lbl_InstructionsNumber
             // 
-            this.label7.Location = new System.Drawing.Point(216, 156);
-            this.label7.Name = "label7";
-            this.label7.Size = new System.Drawing.Size(72, 21);
-            this.label7.TabIndex = 32;
-            this.label7.Text = "指示書番号";
-            this.label7.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_InstructionsNumber.Location = new System.Drawing.Point(216, 156);
+            this.lbl_InstructionsNumber.Name = "lbl_InstructionsNumber";
+            this.lbl_InstructionsNumber.Size = new System.Drawing.Size(72, 21);
+            this.lbl_InstructionsNumber.TabIndex = 32;
+            this.lbl_InstructionsNumber.Text = "指示書番号";
+            this.lbl_InstructionsNumber.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // lbx_InstructionsNumber
             // 
@@ -668,14 +668,14 @@ namespace SalesInput
             this.btn_InstructionsNumber.UseVisualStyleBackColor = true;
             this.btn_InstructionsNumber.Click += new System.EventHandler(this.btn_InstructionsNumber_Click);
             // 
-            // label19
+            // lbl_CostQuoteNo
             // 
-            this.label19.Location = new System.Drawing.Point(430, 156);
-            this.label19.Name = "label19";
-            this.label19.Size = new System.Drawing.Size(72, 21);
-            this.label19.TabIndex = 35;
-            this.label19.Text = "見積書番号";
-            this.label19.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_CostQuoteNo.Location = new System.Drawing.Point(430, 156);
+            this.lbl_CostQuoteNo.Name = "lbl_CostQuoteNo";
+            this.lbl_CostQuoteNo.Size = new System.Drawing.Size(72, 21);
+            this.lbl_CostQuoteNo.TabIndex = 35;
+            this.lbl_CostQuoteNo.Text = "見積書番号";
+            this.lbl_CostQuoteNo.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // txb_CostQuoteNo
             // 
@@ -688,14 +688,14 @@ namespace SalesInput
             this.txb_CostQuoteNo.TabIndex = 36;
             this.txb_CostQuoteNo.TabStop = false;
             // 
-            // label9
+            // lbl_ProcessMemo
             // 
-            this.label9.Location = new System.Drawing.Point(720, 188);
-            this.label9.Name = "label9";
-            this.label9.Size = new System.Drawing.Size(120, 18);
-            this.label9.TabIndex = 37;
-            this.label9.Text = "売上連絡用メモ";
-            this.label9.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_ProcessMemo.Location = new System.Drawing.Point(720, 188);
+            this.lbl_ProcessMemo.Name = "lbl_ProcessMemo";
+            this.lbl_ProcessMemo.Size = new System.Drawing.Size(120, 18);
+            this.lbl_ProcessMemo.TabIndex = 37;
+            this.lbl_ProcessMemo.Text = "売上連絡用メモ";
+            this.lbl_ProcessMemo.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // txb_ProcessMemo
             // 
@@ -841,14 +841,14 @@ namespace SalesInput
             this.tsm_Paste.Text = "貼り付け";
             this.tsm_Paste.Click += new System.EventHandler(this.tsm_Paste_Click);
             // 
-            // label8
+            // lbl_Memo
             // 
-            this.label8.Location = new System.Drawing.Point(12, 560);
-            this.label8.Name = "label8";
-            this.label8.Size = new System.Drawing.Size(72, 21);
-            this.label8.TabIndex = 40;
-            this.label8.Text = "備考";
-            this.label8.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_Memo.Location = new System.Drawing.Point(12, 560);
+            this.lbl_Memo.Name = "lbl_Memo";
+            this.lbl_Memo.Size = new System.Drawing.Size(72, 21);
+            this.lbl_Memo.TabIndex = 40;
+            this.lbl_Memo.Text = "備考";
+            this.lbl_Memo.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // txb_Memo
             // 
@@ -862,14 +862,14 @@ namespace SalesInput
             this.txb_Memo.TabIndex = 41;
             this.txb_Memo.Validated += new System.EventHandler(this.txb_Memo_Validated);
             // 
-            // label17
+            // lbl_Discount
             // 
-            this.label17.Location = new System.Drawing.Point(520, 560);
-            this.label17.Name = "label17";
-            this.label17.Size = new System.Drawing.Size(72, 21);
-            this.label17.TabIndex = 42;
-            this.label17.Text = "値引き";
-            this.label17.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_Discount.Location = new System.Drawing.Point(520, 560);
+            this.lbl_Discount.Name = "lbl_Discount";
+            this.lbl_Discount.Size = new System.Drawing.Size(72, 21);
+            this.lbl_Discount.TabIndex = 42;
+            this.lbl_Discount.Text = "値引き";
+            this.lbl_Discount.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // tbx_Discount
             // 
@@ -882,14 +882,14 @@ namespace SalesInput
             this.tbx_Discount.Leave += new System.EventHandler(this.tbx_Discount_Leave);
             this.tbx_Discount.Validated += new System.EventHandler(this.tbx_Discount_Validated);
             // 
-            // label2
+            // lbl_Subtotal
             // 
-            this.label2.Location = new System.Drawing.Point(520, 587);
-            this.label2.Name = "label2";
-            this.label2.Size = new System.Drawing.Size(72, 21);
-            this.label2.TabIndex = 44;
-            this.label2.Text = "小計(税抜)";
-            this.label2.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_Subtotal.Location = new System.Drawing.Point(520, 587);
+            this.lbl_Subtotal.Name = "lbl_Subtotal";
+            this.lbl_Subtotal.Size = new System.Drawing.Size(72, 21);
+            this.lbl_Subtotal.TabIndex = 44;
+            this.lbl_Subtotal.Text = "小計(税抜)";
+            this.lbl_Subtotal.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // tbx_TotalTax
             // 
@@ -901,14 +901,14 @@ namespace SalesInput
             this.tbx_TotalTax.TabStop = false;
             this.tbx_TotalTax.TextAlign = System.Windows.Forms.HorizontalAlignment.Right;
             // 
-            // label3
+            // lbl_ConsumptionTax
             // 
-            this.label3.Location = new System.Drawing.Point(740, 560);
-            this.label3.Name = "label3";
-            this.label3.Size = new System.Drawing.Size(72, 21);
-            this.label3.TabIndex = 46;
-            this.label3.Text = "消費税";
-            this.label3.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_ConsumptionTax.Location = new System.Drawing.Point(740, 560);
+            this.lbl_ConsumptionTax.Name = "lbl_ConsumptionTax";
+            this.lbl_ConsumptionTax.Size = new System.Drawing.Size(72, 21);
+            this.lbl_ConsumptionTax.TabIndex = 46;
+            this.lbl_ConsumptionTax.Text = "消費税";
+            this.lbl_ConsumptionTax.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // txb_Amount_Hidde
             // 
@@ -920,14 +920,14 @@ namespace SalesInput
             this.txb_Amount_Hidde.TabStop = false;
             this.txb_Amount_Hidde.TextAlign = System.Windows.Forms.HorizontalAlignment.Right;
             // 
-            // label15
+            // lbl_TotalAmount
             // 
-            this.label15.Location = new System.Drawing.Point(740, 587);
-            this.label15.Name = "label15";
-            this.label15.Size = new System.Drawing.Size(72, 21);
-            this.label15.TabIndex = 48;
-            this.label15.Text = "合計金額";
-            this.label15.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.lbl_TotalAmount.Location = new System.Drawing.Point(740, 587);
+            this.lbl_TotalAmount.Name = "lbl_TotalAmount";
+            this.lbl_TotalAmount.Size = new System.Drawing.Size(72, 21);
+            this.lbl_TotalAmount.TabIndex = 48;
+            this.lbl_TotalAmount.Text = "合計金額";
+            this.lbl_TotalAmount.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // tbx_TotalAmount
             // 
@@ -939,16 +939,16 @@ namespace SalesInput
             this.tbx_TotalAmount.TabStop = false;
             this.tbx_TotalAmount.TextAlign = System.Windows.Forms.HorizontalAlignment.Right;
             // 
-            // button1
+            // btn_Sample
             // 
-            this.button1.Location = new System.Drawing.Point(12, 640);
-            this.button1.Name = "button1";
-            this.button1.Size = new System.Drawing.Size(89, 30);
-            this.button1.TabIndex = 51;
-            this.button1.Text = "サンプル";
-            this.button1.UseVisualStyleBackColor = true;
-            this.button1.Visible = false;
-            this.button1.Click += new System.EventHandler(this.button1_Click);
+            this.btn_Sample.Location = new System.Drawing.Point(12, 640);
+            this.btn_Sample.Name = "btn_Sample";
+            this.btn_Sample.Size = new System.Drawing.Size(89, 30);
+            this.btn_Sample.TabIndex = 51;
+            this.btn_Sample.Text = "サンプル";
+            this.btn_Sample.UseVisualStyleBackColor = true;
+            this.btn_Sample.Visible = false;
+            this.btn_Sample.Click += new System.EventHandler(this.btn_Sample_Click);
             // 
             // btn_Entry
             // 
@@ -978,57 +978,57 @@ namespace SalesInput
             this.ClientSize = new System.Drawing.Size(1002, 682);
             this.Controls.Add(this.btn_Entry);
             this.Controls.Add(this.btn_Cancel);
-            this.Controls.Add(this.button1);
+            this.Controls.Add(this.btn_Sample);
             this.Controls.Add(this.tbx_TotalAmount);
-            this.Controls.Add(this.label15);
+            this.Controls.Add(this.lbl_TotalAmount);
             this.Controls.Add(this.txb_Amount_Hidde);
-            this.Controls.Add(this.label3);
+            this.Controls.Add(this.lbl_ConsumptionTax);
             this.Controls.Add(this.tbx_TotalTax);
-            this.Controls.Add(this.label2);
+            this.Controls.Add(this.lbl_Subtotal);
             this.Controls.Add(this.tbx_Discount);
-            this.Controls.Add(this.label17);
+            this.Controls.Add(this.lbl_Discount);
             this.Controls.Add(this.txb_Memo);
-            this.Controls.Add(this.label8);
+            this.Controls.Add(this.lbl_Memo);
             this.Controls.Add(this.grid);
             this.Controls.Add(this.txb_ProcessMemo);
-            this.Controls.Add(this.label9);
+            this.Controls.Add(this.lbl_ProcessMemo);
             this.Controls.Add(this.txb_CostQuoteNo);
-            this.Controls.Add(this.label19);
+            this.Controls.Add(this.lbl_CostQuoteNo);
             this.Controls.Add(this.btn_InstructionsNumber);
             this.Controls.Add(this.lbx_InstructionsNumber);
-            this.Controls.Add(this.label7);
+            this.Controls.Add(this.lbl_InstructionsNumber);
             this.Controls.Add(this.btn_EstimateNum);
             this.Controls.Add(this.tbx_EstimateNum);
-            this.Controls.Add(this.label6);
+            this.Controls.Add(this.lbl_EstimateNum);
             this.Controls.Add(this.grb_Currency);
-            this.Controls.Add(this.groupBox1);
+            this.Controls.Add(this.grb_BillingConfirm);
             this.Controls.Add(this.sendStatusBox);
             this.Controls.Add(this.grb_RegistrationStatus);
             this.Controls.Add(this.btn_Rate);
             this.Controls.Add(this.tbx_Rate);
-            this.Controls.Add(this.label18);
+            this.Controls.Add(this.lbl_Rate);
             this.Controls.Add(this.cmb_TaxCategory);
-            this.Controls.Add(this.label13);
+            this.Controls.Add(this.lbl_TaxCategory);
             this.Controls.Add(this.cmb_TaxationMethod);
-            this.Controls.Add(this.label16);
+            this.Controls.Add(this.lbl_TaxationMethod);
             this.Controls.Add(this.cmb_Sales);
-            this.Controls.Add(this.label5);
+            this.Controls.Add(this.lbl_Sales);
             this.Controls.Add(this.btn_DatePaymentAuto);
             this.Controls.Add(this.dtp_DatePayment);
-            this.Controls.Add(this.label12);
+            this.Controls.Add(this.lbl_DatePayment);
             this.Controls.Add(this.btn_CutoffDateAuto);
             this.Controls.Add(this.dtp_BillingDate);
-            this.Controls.Add(this.label11);
+            this.Controls.Add(this.lbl_BillingDate);
             this.Controls.Add(this.cmb_Billing);
             this.Controls.Add(this.txb_Billing);
-            this.Controls.Add(this.label14);
+            this.Controls.Add(this.lbl_Billing);
             this.Controls.Add(this.cmb_CustomerName);
             this.Controls.Add(this.tbx_CustomerCode);
-            this.Controls.Add(this.label4);
+            this.Controls.Add(this.lbl_Customer);
             this.Controls.Add(this.dtp_DocumentDate);
-            this.Controls.Add(this.label10);
+            this.Controls.Add(this.lbl_DocumentDate);
             this.Controls.Add(this.tbx_SlipNum);
-            this.Controls.Add(this.label1);
+            this.Controls.Add(this.lbl_SlipNum);
             this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog;
             this.KeyPreview = true;
             this.MaximizeBox = false;
@@ -1043,8 +1043,8 @@ namespace SalesInput
             this.grb_RegistrationStatus.PerformLayout();
             this.sendStatusBox.ResumeLayout(false);
             this.sendStatusBox.PerformLayout();
-            this.groupBox1.ResumeLayout(false);
-            this.groupBox1.PerformLayout();
+            this.grb_BillingConfirm.ResumeLayout(false);
+            this.grb_BillingConfirm.PerformLayout();
             this.grb_Currency.ResumeLayout(false);
             this.grb_Currency.PerformLayout();
             ((System.ComponentModel.ISupportInitialize)(this.grid)).EndInit();
@@ -1055,29 +1055,29 @@ namespace SalesInput
 
         #endregion
 
-        private System.Windows.Forms.Label label1;
+        private System.Windows.Forms.Label lbl_SlipNum;
         private System.Windows.Forms.TextBox tbx_SlipNum;
-        private System.Windows.Forms.Label label10;
+        private System.Windows.Forms.Label lbl_DocumentDate;
         private CommonControlsLib.Controls.CustomDateTimePicker dtp_DocumentDate;
-        private System.Windows.Forms.Label label4;
+        private System.Windows.Forms.Label lbl_Customer;
         private System.Windows.Forms.TextBox tbx_CustomerCode;
         private CommonControlsLib.Controls.CustomComboBox cmb_CustomerName;
-        private System.Windows.Forms.Label label14;
+        private System.Windows.Forms.Label lbl_Billing;
         private System.Windows.Forms.TextBox txb_Billing;
         private CommonControlsLib.Controls.CustomComboBox cmb_Billing;
-        private System.Windows.Forms.Label label11;
+        private System.Windows.Forms.Label lbl_BillingDate;
         private CommonControlsLib.Controls.CustomDateTimePicker dtp_BillingDate;
         private System.Windows.Forms.Button btn_CutoffDateAuto;
-        private System.Windows.Forms.Label label12;
+        private System.Windows.Forms.Label lbl_DatePayment;
         private CommonControlsLib.Controls.CustomDateTimePicker dtp_DatePayment;
         private System.Windows.Forms.Button btn_DatePaymentAuto;
-        private System.Windows.Forms.Label label5;
+        private System.Windows.Forms.Label lbl_Sales;
         private CommonControlsLib.Controls.CustomComboBox cmb_Sales;
-        private System.Windows.Forms.Label label16;
+        private System.Windows.Forms.Label lbl_TaxationMethod;
         private CommonControlsLib.Controls.CustomComboBox cmb_TaxationMethod;
-        private System.Windows.Forms.Label label13;
+        private System.Windows.Forms.Label lbl_TaxCategory;
         private CommonControlsLib.Controls.CustomComboBox cmb_TaxCategory;
-        private System.Windows.Forms.Label label18;
+        private System.Windows.Forms.Label lbl_Rate;
         private System.Windows.Forms.TextBox tbx_Rate;
         private System.Windows.Forms.Button btn_Rate;
         private System.Windows.Forms.GroupBox grb_RegistrationStatus;
@@ -1086,21 +1086,21 @@ namespace SalesInput
         private System.Windows.Forms.GroupBox sendStatusBox;
         private System.Windows.Forms.RadioButton rbt_NotSend;
         private System.Windows.Forms.RadioButton rbt_Send;
-        private System.Windows.Forms.GroupBox groupBox1;
+        private System.Windows.Forms.GroupBox grb_BillingConfirm;
         private System.Windows.Forms.RadioButton rdb_NotConfirm;
         private System.Windows.Forms.RadioButton rdb_Confirm;
         private System.Windows.Forms.GroupBox grb_Currency;
         private System.Windows.Forms.RadioButton rbn_Dol;
         private System.Windows.Forms.RadioButton rbn_En;
-        private System.Windows.Forms.Label label6;
+        private System.Windows.Forms.Label lbl_EstimateNum;
         private System.Windows.Forms.TextBox tbx_EstimateNum;
         private System.Windows.Forms.Button btn_EstimateNum;
-        private System.Windows.Forms.Label label7;
+        private System.Windows.Forms.Label lbl_InstructionsNumber;
         private System.Windows.Forms.TextBox lbx_InstructionsNumber;
         private System.Windows.Forms.Button btn_InstructionsNumber;
-        private System.Windows.Forms.Label label19;
+        private System.Windows.Forms.Label lbl_CostQuoteNo;
         private System.Windows.Forms.TextBox txb_CostQuoteNo;
-        private System.Windows.Forms.Label label9;
+        private System.Windows.Forms.Label lbl_ProcessMemo;
         private System.Windows.Forms.TextBox txb_ProcessMemo;
         private System.Windows.Forms.DataGridView grid;
         private System.Windows.Forms.DataGridViewTextBoxColumn clm_InstructionsNumber;
@@ -1114,17 +1114,17 @@ namespace SalesInput
         private System.Windows.Forms.ContextMenuStrip cms_gridMenu;
         private System.Windows.Forms.ToolStripMenuItem tsm_Copy;
         private System.Windows.Forms.ToolStripMenuItem tsm_Paste;
-        private System.Windows.Forms.Label label8;
+        private System.Windows.Forms.Label lbl_Memo;
         private System.Windows.Forms.TextBox txb_Memo;
-        private System.Windows.Forms.Label label17;
+        private System.Windows.Forms.Label lbl_Discount;
         private System.Windows.Forms.TextBox tbx_Discount;
-        private System.Windows.Forms.Label label2;
+        private System.Windows.Forms.Label lbl_Subtotal;
         private System.Windows.Forms.TextBox tbx_TotalTax;
-        private System.Windows.Forms.Label label3;
+        private System.Windows.Forms.Label lbl_ConsumptionTax;
         private System.Windows.Forms.TextBox txb_Amount_Hidde;
-        private System.Windows.Forms.Label label15;
+        private System.Windows.Forms.Label lbl_TotalAmount;
         private System.Windows.Forms.TextBox tbx_TotalAmount;
-        private System.Windows.Forms.Button button1;
+        private System.Windows.Forms.Button btn_Sample;
         private System.Windows.Forms.Button btn_Entry;
         private System.Windows.Forms.Button btn_Cancel;
     }

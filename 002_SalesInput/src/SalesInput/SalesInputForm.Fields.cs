@@ -1,7 +1,5 @@
 using System;
 using System.Drawing;
-using System.Media;
-using System.Security.Cryptography;
 using System.Windows.Forms;
 
 using Excel = Microsoft.Office.Interop.Excel;
@@ -89,23 +87,23 @@ namespace SalesInput
         private int InvoicePrintingUnitPriceX = 40;
         private int InvoicePrintingAmountX = 50;
         private int InvoicePrintingRemarksX = 60;
-        private int InvoicePrintingStartCol = 16;
-        private int InvoicePrintingStartCol2nd = 2;
+        private int InvoicePrintingStartRow = 16;
+        private int InvoicePrintingStartRow2nd = 2;
         private int RowMax1st = 18;
         private int RowMax2nd = 24;
         private int TotalRow1st = 34;
         private int TotalRow2nd = 26;
         private int AbstractCol = 8;
         private int DiscountRow1st { get { return TotalRow1st - 1; } }
-        private int DiscountRow2st { get { return TotalRow2nd - 1; } }
+        private int DiscountRow2nd { get { return TotalRow2nd - 1; } }
         private int TotalTaxCol = 33;
         private int AmountCol = 46;
-        private int TotalAmount = 59;
+        private int TotalAmountCol = 59;
         private int AddressCol = 4;
         private int DateCol = 36;
         private int CustomerCodeCol = 44;
         private int SalesCol = 53;
-        private int SlipNuCol = 61;
+        private int SlipNumCol = 61;
         private static string DELIVERY_EN_FileTemplateName = "納品書テンプレート.xls";
         private static string DELIVERY_DOL_FileTemplateName = "納品書テンプレート _English.xls";
         #endregion

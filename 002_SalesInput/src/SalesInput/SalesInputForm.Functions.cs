@@ -94,11 +94,11 @@ namespace SalesInput
                 {
                     if (!_instructionsNumberData.BillingID.Equals(cmb_Billing.SelectedItem.Id))
                     {
-                        label14.ForeColor = changeColor;
+                        lbl_Billing.ForeColor = changeColor;
                     }
                     else
                     {
-                        label14.ForeColor = beforeColor;
+                        lbl_Billing.ForeColor = beforeColor;
                     }
                 }
             }
@@ -163,11 +163,11 @@ namespace SalesInput
 
         private void cmb_Billing_SelectionChangeCommitted(object sender, EventArgs e)
         {
-            bool confirmation = false;
+            bool isBlankSelected = false;
 
             try
             {
-                CustomComboBoxItemType item = cmb_Billing.SelectedItem as CustomComboBoxItemType;
+                CustomComboBoxItemType item = cmb_Billing.SelectedItem;
                 // The blank entry clears dates, billing code and terms, and the highlight is still
                 // updated before the early return.
                 if (!item.Id.Equals(CommonConstantClass._BlankCode))
@@ -177,7 +177,7 @@ namespace SalesInput
                 else
                 {
 
-                    confirmation = true;
+                    isBlankSelected = true;
 
                     dtp_BillingDate.Value = null;
                     dtp_DatePayment.Value = null;
@@ -192,15 +192,15 @@ namespace SalesInput
                     // also the blank code.
                     if (!_instructionsNumberData.BillingID.Equals(item.Id))
                     {
-                        label14.ForeColor = changeColor;
+                        lbl_Billing.ForeColor = changeColor;
                     }
                     else
                     {
-                        label14.ForeColor = beforeColor;
+                        lbl_Billing.ForeColor = beforeColor;
                     }
                 }
 
-                if (confirmation)
+                if (isBlankSelected)
                 {
                     return;
                 }
@@ -297,9 +297,9 @@ namespace SalesInput
                 // The title column holds a code. Its display name comes from the category master
                 // under the title category code.
                 int title = int.Parse(row["敬称"].ToString());
-                DataRowCollection rows2 = db.Select区分マスターFor区分idAnd区分コード(CommonConstantClass.区分コード_敬称, title);
-                DataRow row2 = rows2[0];
-                _MasterCustomerRegData.Title = row2["名称"].ToString();
+                DataRowCollection titleRows = db.Select区分マスターFor区分idAnd区分コード(CommonConstantClass.区分コード_敬称, title);
+                DataRow titleRow = titleRows[0];
+                _MasterCustomerRegData.Title = titleRow["名称"].ToString();
 
 
 
@@ -334,21 +334,21 @@ namespace SalesInput
         private void checkTaxExemption()
         {
 
-            bool isruppe = false;
+            bool isTaxExempt = false;
 
             if (cmb_TaxationMethod.SelectedItem.Id.Equals("3"))
             {
-                isruppe = true;
+                isTaxExempt = true;
             }
             else
             {
-                isruppe = false;
+                isTaxExempt = false;
                 rbn_En.Checked = true;
             }
 
-            grb_Currency.Enabled = isruppe;
-            tbx_Rate.Enabled = isruppe;
-            btn_Rate.Enabled = isruppe;
+            grb_Currency.Enabled = isTaxExempt;
+            tbx_Rate.Enabled = isTaxExempt;
+            btn_Rate.Enabled = isTaxExempt;
 
             changeCurrency();
         }
@@ -373,16 +373,16 @@ namespace SalesInput
                         // shown as a change.
                         if (string.IsNullOrEmpty(_instructionsNumberData.TaxationMethod))
                         {
-                            label16.ForeColor = beforeColor;
+                            lbl_TaxationMethod.ForeColor = beforeColor;
                         }
                         else
                         {
-                            label16.ForeColor = changeColor;
+                            lbl_TaxationMethod.ForeColor = changeColor;
                         }
                     }
                     else
                     {
-                        label16.ForeColor = beforeColor;
+                        lbl_TaxationMethod.ForeColor = beforeColor;
                     }
                 }
             }
@@ -404,10 +404,10 @@ namespace SalesInput
         /// </summary>
         private void setUnitPrice()
         {
-            CustomComboBoxItemType taxCategory = cmb_TaxCategory.SelectedItem as CustomComboBoxItemType;
-            CustomComboBoxItemType taxationMe = cmb_TaxationMethod.SelectedItem as CustomComboBoxItemType;
+            CustomComboBoxItemType taxCategory = cmb_TaxCategory.SelectedItem;
+            CustomComboBoxItemType taxationMethod = cmb_TaxationMethod.SelectedItem;
 
-            if (taxationMe.Id.Equals("1"))
+            if (taxationMethod.Id.Equals("1"))
             {
 
 
@@ -427,11 +427,11 @@ namespace SalesInput
                     tbx_TotalAmount.Text = "-";
                 }
             }
-            else if (taxationMe.Id.Equals("2"))
+            else if (taxationMethod.Id.Equals("2"))
             {
                 setUnitPrice(_UnitPriceType.UnitPriceTypeA);
             }
-            else if (taxationMe.Id.Equals("3"))
+            else if (taxationMethod.Id.Equals("3"))
             {
                 setUnitPrice(_UnitPriceType.UnitPriceTypeC);
                 tbx_TotalAmount.Text = "-";
@@ -497,11 +497,11 @@ namespace SalesInput
                     DateTime? val = _instructionsNumberData.BillingDate;
                     if (val != null && val != dtp_BillingDate.Value)
                     {
-                        label11.ForeColor = changeColor;
+                        lbl_BillingDate.ForeColor = changeColor;
                     }
                     else
                     {
-                        label11.ForeColor = beforeColor;
+                        lbl_BillingDate.ForeColor = beforeColor;
                     }
                 }
             }
@@ -521,11 +521,11 @@ namespace SalesInput
                 DateTime? val = _instructionsNumberData.DatePayment;
                 if (val != null && val != dtp_DatePayment.Value)
                 {
-                    label12.ForeColor = changeColor;
+                    lbl_DatePayment.ForeColor = changeColor;
                 }
                 else
                 {
-                    label12.ForeColor = beforeColor;
+                    lbl_DatePayment.ForeColor = beforeColor;
                 }
             }
         }
@@ -538,16 +538,16 @@ namespace SalesInput
                 {
                     if (string.IsNullOrEmpty(_instructionsNumberData.SalesRepresentative))
                     {
-                        label5.ForeColor = beforeColor;
+                        lbl_Sales.ForeColor = beforeColor;
                     }
                     else
                     {
-                        label5.ForeColor = changeColor;
+                        lbl_Sales.ForeColor = changeColor;
                     }
                 }
                 else
                 {
-                    label5.ForeColor = beforeColor;
+                    lbl_Sales.ForeColor = beforeColor;
                 }
             }
         }
@@ -585,7 +585,7 @@ namespace SalesInput
         {
             if (_isInstructionsNumber)
             {
-                // The list box holds one number per line, while the loaded instruction stores them
+                // The text box holds one number per line, while the loaded instruction stores them
                 // comma-separated, so "A1\r\nA2" is compared as "A1,A2".
                 string instructionsNumber = lbx_InstructionsNumber.Text.Replace("\r\n", ",");
 
@@ -593,16 +593,16 @@ namespace SalesInput
                 {
                     if (string.IsNullOrEmpty(_instructionsNumberData.InstructionsNumber))
                     {
-                        label7.ForeColor = beforeColor;
+                        lbl_InstructionsNumber.ForeColor = beforeColor;
                     }
                     else
                     {
-                        label7.ForeColor = changeColor;
+                        lbl_InstructionsNumber.ForeColor = changeColor;
                     }
                 }
                 else
                 {
-                    label7.ForeColor = beforeColor;
+                    lbl_InstructionsNumber.ForeColor = beforeColor;
                 }
             }
         }
@@ -615,16 +615,16 @@ namespace SalesInput
                 {
                     if (string.IsNullOrEmpty(_instructionsNumberData.Memo))
                     {
-                        label8.ForeColor = beforeColor;
+                        lbl_Memo.ForeColor = beforeColor;
                     }
                     else
                     {
-                        label8.ForeColor = changeColor;
+                        lbl_Memo.ForeColor = changeColor;
                     }
                 }
                 else
                 {
-                    label8.ForeColor = beforeColor;
+                    lbl_Memo.ForeColor = beforeColor;
                 }
             }
         }
@@ -637,16 +637,16 @@ namespace SalesInput
                 {
                     if (string.IsNullOrEmpty(_instructionsNumberData.Discount))
                     {
-                        label17.ForeColor = beforeColor;
+                        lbl_Discount.ForeColor = beforeColor;
                     }
                     else
                     {
-                        label17.ForeColor = changeColor;
+                        lbl_Discount.ForeColor = changeColor;
                     }
                 }
                 else
                 {
-                    label17.ForeColor = beforeColor;
+                    lbl_Discount.ForeColor = beforeColor;
                 }
             }
         }
@@ -657,11 +657,11 @@ namespace SalesInput
             {
                 if (!_instructionsNumberData.CustomerID.Equals(cmb_CustomerName.SelectedItem.Id))
                 {
-                    label4.ForeColor = changeColor;
+                    lbl_Customer.ForeColor = changeColor;
                 }
                 else
                 {
-                    label4.ForeColor = beforeColor;
+                    lbl_Customer.ForeColor = beforeColor;
                 }
                 setBillingData(int.Parse(cmb_CustomerName.SelectedItem._Code));
             }
@@ -673,11 +673,11 @@ namespace SalesInput
             {
                 if (!_instructionsNumberData.BillingID.Equals(cmb_Billing.SelectedItem.Id))
                 {
-                    label14.ForeColor = changeColor;
+                    lbl_Billing.ForeColor = changeColor;
                 }
                 else
                 {
-                    label14.ForeColor = beforeColor;
+                    lbl_Billing.ForeColor = beforeColor;
                 }
             }
         }
@@ -705,7 +705,7 @@ namespace SalesInput
                 db.Connect();
 
 
-                DataRowCollection rows = db.Select消費税テーブル(dtp_DocumentDate.Value.Value);
+                DataRowCollection rows = db.Select消費税テーブル(date);
 
                 if (rows.Count == 0)
                 {
@@ -748,18 +748,18 @@ namespace SalesInput
                     // A loaded instruction without a document date is never highlighted.
                     if (!_instructionsNumberData.DocumentDate.HasValue)
                     {
-                        label10.ForeColor = beforeColor;
+                        lbl_DocumentDate.ForeColor = beforeColor;
                     }
                     else
                     {
                         DateTime val = _instructionsNumberData.DocumentDate.Value;
                         if (val.CompareTo(dtp_DocumentDate.Value.Value) != 0)
                         {
-                            label10.ForeColor = changeColor;
+                            lbl_DocumentDate.ForeColor = changeColor;
                         }
                         else
                         {
-                            label10.ForeColor = beforeColor;
+                            lbl_DocumentDate.ForeColor = beforeColor;
                         }
                     }
                 }
@@ -846,20 +846,20 @@ namespace SalesInput
         private void changeCurrency()
         {
 
-            bool isruppe = false;
+            bool isEn = false;
 
             CultureInfo cultureInfo = null;
             string 出力桁数 = string.Empty;
 
             if (rbn_En.Checked)
             {
-                isruppe = true;
+                isEn = true;
                 cultureInfo = CommonConstantClass.EnCultureInfo;
                 出力桁数 = "c0";
             }
             else
             {
-                isruppe = false;
+                isEn = false;
                 cultureInfo = CommonConstantClass.DolCultureInfo;
                 出力桁数 = "c2";
             }
@@ -874,11 +874,11 @@ namespace SalesInput
 
             // When reached through checkTaxExemption, this runs after that method's enable step,
             // so the rate controls end up following rbn_En.
-            tbx_Rate.Enabled = isruppe;
+            tbx_Rate.Enabled = isEn;
 
 
 
-            btn_Rate.Enabled = isruppe;
+            btn_Rate.Enabled = isEn;
 
             setUnitPrice();
         }
@@ -998,7 +998,7 @@ namespace SalesInput
         /// </summary>
         private void cmb_CustomerName_SelectedValueChanged(object sender, EventArgs e)
         {
-            CustomComboBoxItemType item = cmb_CustomerName.SelectedItem as CustomComboBoxItemType;
+            CustomComboBoxItemType item = cmb_CustomerName.SelectedItem;
 
             if (!item.Id.Equals(CommonConstantClass._BlankCode))
             {
@@ -1019,11 +1019,11 @@ namespace SalesInput
             {
                 if (!_instructionsNumberData.CustomerID.Equals(item._Code))
                 {
-                    label4.ForeColor = changeColor;
+                    lbl_Customer.ForeColor = changeColor;
                 }
                 else
                 {
-                    label4.ForeColor = beforeColor;
+                    lbl_Customer.ForeColor = beforeColor;
                 }
             }
 
@@ -1041,28 +1041,28 @@ namespace SalesInput
                 if (_isInstructionsNumber)
                 {
 
-                    int val = 0;
+                    int checkedValue = 0;
 
                     // Checked maps to 1 and unchecked to 0, to compare with the instruction's
                     // Billing value.
                     if (rdb_Confirm.Checked)
                     {
-                        val = 1;
+                        checkedValue = 1;
                     }
                     else
                     {
-                        val = 0;
+                        checkedValue = 0;
                     }
 
 
 
-                    if (_instructionsNumberData.Billing != val)
+                    if (_instructionsNumberData.Billing != checkedValue)
                     {
-                        groupBox1.ForeColor = changeColor;
+                        grb_BillingConfirm.ForeColor = changeColor;
                     }
                     else
                     {
-                        groupBox1.ForeColor = beforeColor;
+                        grb_BillingConfirm.ForeColor = beforeColor;
                     }
                 }
             }
@@ -1085,9 +1085,9 @@ namespace SalesInput
             {
                 string data = SplitDatas[i];
 
-                DataRowCollection rows2 = db.Select見積データ関係For指示書番号(data);
+                DataRowCollection matchedRows = db.Select見積データ関係For指示書番号(data);
 
-                foreach (DataRow row in rows2)
+                foreach (DataRow row in matchedRows)
                 {
                     rows.Add(row);
                 }
@@ -1117,10 +1117,10 @@ namespace SalesInput
                 // Line breaks are reduced to '\n' and trailing ones are dropped, so "E1\r\nE2\r\n"
                 // becomes the two numbers "E1" and "E2". A blank line in the middle still yields
                 // an empty entry.
-                string temp = tbx_EstimateNum.Text.Replace('\r'.ToString(), "");
-                temp = temp.TrimEnd('\n');
+                string estimateNumText = tbx_EstimateNum.Text.Replace('\r'.ToString(), "");
+                estimateNumText = estimateNumText.TrimEnd('\n');
 
-                string[] SplitDatas = temp.Split('\n');
+                string[] SplitDatas = estimateNumText.Split('\n');
 
                 // The count is taken after trimming, so a closing Enter does not count towards the
                 // ten-number limit.
@@ -1136,10 +1136,10 @@ namespace SalesInput
 
                 List<DataRow> rows = new List<DataRow>();
 
-                DataRowCollection rows2 = db.Select見積データ関係For見積番号(SplitDatas);
+                DataRowCollection matchedRows = db.Select見積データ関係For見積番号(SplitDatas);
 
 
-                foreach (DataRow row in rows2)
+                foreach (DataRow row in matchedRows)
                 {
                     rows.Add(row);
                 }
@@ -1185,23 +1185,23 @@ namespace SalesInput
         {
             if (row.Table.Columns.Contains(columnName))
             {
-                string str1 = row[columnName].ToString();
+                string columnValue = row[columnName].ToString();
                 // Splitting on '\r' and '\n' as separate characters leaves empty entries between
                 // them, and an empty value splits to one empty entry. So an empty column value
                 // always counts as already present and is never appended.
                 string[] strs = value.Split(Environment.NewLine.ToCharArray());
 
-                bool check = false;
+                bool isPresent = false;
 
                 foreach (string val in strs)
                 {
-                    if (val.Equals(str1))
+                    if (val.Equals(columnValue))
                     {
-                        check = true;
+                        isPresent = true;
                     }
                 }
 
-                if (!check)
+                if (!isPresent)
                 {
                     value += row[columnName].ToString();
                     value += System.Environment.NewLine;

@@ -45,7 +45,7 @@ namespace SalesInput
                     // The editing control is reused from cell to cell, so both key filters are
                     // removed before one is added. Without this, handlers pile up and a quantity
                     // cell could keep the unit-price filter from a cell edited earlier.
-                    tb.KeyPress -= grid_KeyPress2;
+                    tb.KeyPress -= grid_KeyPressDecimal;
                     if (view.Columns[columnIndex].Name.Equals(clm_Quantity.Name) || view.Columns[columnIndex].Name.Equals(clm_UnitPrice.Name))
                     {
                         if (view.Columns[columnIndex].Name.Equals(clm_Quantity.Name))
@@ -54,7 +54,7 @@ namespace SalesInput
                         }
                         else if (view.Columns[columnIndex].Name.Equals(clm_UnitPrice.Name))
                         {
-                            tb.KeyPress += grid_KeyPress2;
+                            tb.KeyPress += grid_KeyPressDecimal;
                         }
                     }
                 }
@@ -396,8 +396,8 @@ namespace SalesInput
                         grid.Columns[clm_UnitPrice.Name].DefaultCellStyle.Format = clmUnitPriceDefaultCellStyleFormat_EnDouble;
                         return;
                     }
-                    double doubleData = 0;
-                    double.TryParse(grid.Rows[e.RowIndex].Cells[e.ColumnIndex].Value.ToString(), out doubleData);
+                    double enteredPrice = 0;
+                    double.TryParse(grid.Rows[e.RowIndex].Cells[e.ColumnIndex].Value.ToString(), out enteredPrice);
                     string taxationMethodValue = cmb_TaxationMethod.SelectedItem.Id;
                     // Method "2" treats the typed price as tax-inclusive. The tax part is price /
                     // 税, rounded by the customer's fraction rule, and UnitPrice is what remains.
@@ -405,17 +405,17 @@ namespace SalesInput
                     // 1100.
                     if (taxationMethodValue.Equals("2"))
                     {
-                        double haba = doubleData / _consumptionTaxTableData.税;
+                        double haba = enteredPrice / _consumptionTaxTableData.税;
                         int amountData = setFraction(haba);
-                        data.UnitPrice = doubleData - amountData;
-                        data.UnitPriceTax = doubleData;
+                        data.UnitPrice = enteredPrice - amountData;
+                        data.UnitPriceTax = enteredPrice;
                     }
                     else
                     {
                         // In the other methods the typed price is the net price, and UnitPriceTax
                         // is derived from it by multiplying by 消費税.
-                        data.UnitPrice = doubleData;
-                        data.UnitPriceTax = doubleData * _consumptionTaxTableData.消費税;
+                        data.UnitPrice = enteredPrice;
+                        data.UnitPriceTax = enteredPrice * _consumptionTaxTableData.消費税;
                     }
                     if (_isInstructionsNumber && _instructionsNumberData.salesListDatas.Count > rowIndex)
                     {
@@ -506,8 +506,8 @@ namespace SalesInput
                     grid.Columns[clm_UnitPrice.Name].DefaultCellStyle.Format = "N2";
                     DataGridViewCell CELL = grid.Rows[e.RowIndex].Cells[e.ColumnIndex];
                     double price = 0;
-                    string temp = cmb_TaxationMethod.SelectedItem.Id;
-                    if (temp.Equals("2"))
+                    string taxationMethodValue = cmb_TaxationMethod.SelectedItem.Id;
+                    if (taxationMethodValue.Equals("2"))
                     {
                         if (data.UnitPriceTax == null)
                         {
@@ -540,8 +540,8 @@ namespace SalesInput
 
         #endregion
 
-        #region panel1のメソッド
-        private void button1_Click(object sender, EventArgs e)
+        #region 入力欄のメソッド
+        private void btn_Sample_Click(object sender, EventArgs e)
         {
             SalesInputData data = sample();
             setGridData(data);
@@ -558,14 +558,14 @@ namespace SalesInput
                 setBillingDate(_MasterCustomerRegData);
                 if (_isInstructionsNumber)
                 {
-                    DateTime? temp1 = _instructionsNumberData.BillingDate;
-                    if (temp1 != null && temp1 != dtp_BillingDate.Value)
+                    DateTime? loadedBillingDate = _instructionsNumberData.BillingDate;
+                    if (loadedBillingDate != null && loadedBillingDate != dtp_BillingDate.Value)
                     {
-                        label11.ForeColor = changeColor;
+                        lbl_BillingDate.ForeColor = changeColor;
                     }
                     else
                     {
-                        label11.ForeColor = beforeColor;
+                        lbl_BillingDate.ForeColor = beforeColor;
                     }
                 }
             }
@@ -646,18 +646,18 @@ namespace SalesInput
             {
                 if (_instructionsNumberData.BillingDate == null)
                 {
-                    label11.ForeColor = beforeColor;
+                    lbl_BillingDate.ForeColor = beforeColor;
                 }
                 else
                 {
-                    DateTime temp2 = (DateTime)_instructionsNumberData.BillingDate;
-                    if (temp2.CompareTo(dtp_BillingDate.Value.Value) != 0)
+                    DateTime loadedBillingDate = (DateTime)_instructionsNumberData.BillingDate;
+                    if (loadedBillingDate.CompareTo(dtp_BillingDate.Value.Value) != 0)
                     {
-                        label11.ForeColor = changeColor;
+                        lbl_BillingDate.ForeColor = changeColor;
                     }
                     else
                     {
-                        label11.ForeColor = beforeColor;
+                        lbl_BillingDate.ForeColor = beforeColor;
                     }
                 }
             }
@@ -710,14 +710,14 @@ namespace SalesInput
                 setDatePayment(_MasterCustomerRegData);
                 if (_isInstructionsNumber)
                 {
-                    DateTime? temp1 = _instructionsNumberData.DatePayment;
-                    if (temp1 != null && temp1 != dtp_DatePayment.Value)
+                    DateTime? loadedDatePayment = _instructionsNumberData.DatePayment;
+                    if (loadedDatePayment != null && loadedDatePayment != dtp_DatePayment.Value)
                     {
-                        label12.ForeColor = changeColor;
+                        lbl_DatePayment.ForeColor = changeColor;
                     }
                     else
                     {
-                        label12.ForeColor = beforeColor;
+                        lbl_DatePayment.ForeColor = beforeColor;
                     }
                 }
             }
@@ -777,18 +777,18 @@ namespace SalesInput
             {
                 if (_instructionsNumberData.DatePayment == null)
                 {
-                    label12.ForeColor = beforeColor;
+                    lbl_DatePayment.ForeColor = beforeColor;
                 }
                 else
                 {
-                    DateTime temp2 = (DateTime)_instructionsNumberData.DatePayment;
-                    if (temp2.CompareTo(dtp_DatePayment.Value.Value) != 0)
+                    DateTime loadedDatePayment = (DateTime)_instructionsNumberData.DatePayment;
+                    if (loadedDatePayment.CompareTo(dtp_DatePayment.Value.Value) != 0)
                     {
-                        label12.ForeColor = changeColor;
+                        lbl_DatePayment.ForeColor = changeColor;
                     }
                     else
                     {
-                        label12.ForeColor = beforeColor;
+                        lbl_DatePayment.ForeColor = beforeColor;
                     }
                 }
             }
@@ -808,16 +808,16 @@ namespace SalesInput
                     // When the loaded tax category is empty, any selection is shown as unchanged.
                     if (string.IsNullOrEmpty(_instructionsNumberData.TaxCategory))
                     {
-                        label13.ForeColor = beforeColor;
+                        lbl_TaxCategory.ForeColor = beforeColor;
                     }
                     else
                     {
-                        label13.ForeColor = changeColor;
+                        lbl_TaxCategory.ForeColor = changeColor;
                     }
                 }
                 else
                 {
-                    label13.ForeColor = beforeColor;
+                    lbl_TaxCategory.ForeColor = beforeColor;
                 }
             }
         }
@@ -829,59 +829,57 @@ namespace SalesInput
         /// <returns></returns>
         private int setFraction(double data)
         {
-            int result = 0;
             // With no customer, or no Fraction set, the value is cast to int, which truncates
             // toward zero: 12.7 gives 12 and -12.7 gives -12.
             if (_MasterCustomerRegData == null || _MasterCustomerRegData.Fraction == null)
             {
                 return (int)data;
             }
-            result = CommonProcessLib.CommonConstantClass.getFraction(data, (int)_MasterCustomerRegData.Fraction);
-            return result;
+            return CommonProcessLib.CommonConstantClass.getFraction(data, (int)_MasterCustomerRegData.Fraction);
         }
 
         /// <summary>
-        /// 金額、金額(内税)、合計金額、合計金額(内消費税)を再計算してPanel5に設定し直す
+        /// 金額、金額(内税)、合計金額、合計金額(内消費税)を再計算して画面に設定し直す
         /// </summary>
         /// <param name="type"></param>
         private void setUnitPrice(_UnitPriceType type)
         {
-            double sum = 0;
-            long sum2 = 0;
-            long sum3 = 0;
+            double netTotal = 0;
+            long grossTotal = 0;
+            long taxTotal = 0;
             for (int i = 0; i < _SalesListDatas.Count; i++)
             {
-                var temp = _SalesListDatas[i];
+                var data = _SalesListDatas[i];
                 // A line with no price or no quantity adds nothing to the totals, and its Amount
                 // cell is left as it was.
-                if (temp.UnitPrice == null || temp.Quantity == null)
+                if (data.UnitPrice == null || data.Quantity == null)
                 {
                     continue;
                 }
                 double BeforeAmountTax = 0;
                 double AmountTax = 0;
                 long amountResult = 0;
-                // In UnitPriceTypeC prices are tax-inclusive. sum collects the rounded gross minus
-                // the rounded tax part, and sum2 collects the gross.
+                // In UnitPriceTypeC prices are tax-inclusive. netTotal collects the rounded gross
+                // minus the rounded tax part, and grossTotal collects the gross.
                 if (type == _UnitPriceType.UnitPriceTypeC)
                 {
-                    temp.UnitPriceTax = setRate((double)temp.UnitPriceTax);
-                    BeforeAmountTax = (double)temp.UnitPriceTax;
-                    amountResult = setFraction(_consumptionTaxTableData.getAmountTax(BeforeAmountTax) * (int)temp.Quantity);
-                    sum = sum + setFraction(BeforeAmountTax * (int)temp.Quantity) - amountResult;
-                    int fraction2 = 0;
+                    data.UnitPriceTax = setRate((double)data.UnitPriceTax);
+                    BeforeAmountTax = (double)data.UnitPriceTax;
+                    amountResult = setFraction(_consumptionTaxTableData.getAmountTax(BeforeAmountTax) * (int)data.Quantity);
+                    netTotal = netTotal + setFraction(BeforeAmountTax * (int)data.Quantity) - amountResult;
+                    int fraction = 0;
                     if (_MasterCustomerRegData != null && _MasterCustomerRegData.Fraction != null)
                     {
-                        fraction2 = (int)_MasterCustomerRegData.Fraction;
+                        fraction = (int)_MasterCustomerRegData.Fraction;
                     }
                     else
                     {
                         // When there is no customer, or no Fraction set, fraction code 1 is passed
                         // to getFraction here, whereas setFraction truncates in that case.
-                        fraction2 = 1;
+                        fraction = 1;
                     }
-                    AmountTax = CommonProcessLib.CommonConstantClass.getFraction(BeforeAmountTax * (int)temp.Quantity, fraction2);
-                    sum2 = sum2 + (long)AmountTax;
+                    AmountTax = CommonProcessLib.CommonConstantClass.getFraction(BeforeAmountTax * (int)data.Quantity, fraction);
+                    grossTotal = grossTotal + (long)AmountTax;
                 }
                 else
                 {
@@ -889,39 +887,39 @@ namespace SalesInput
                     {
                         // The rate always applies to the price as entered, kept in UnitPriceDol,
                         // so pressing the rate button again does not apply it twice.
-                        temp.UnitPriceDol = temp.UnitPriceDol ?? temp.UnitPrice;
-                        temp.UnitPrice = temp.UnitPriceDol;
+                        data.UnitPriceDol = data.UnitPriceDol ?? data.UnitPrice;
+                        data.UnitPrice = data.UnitPriceDol;
                     }
                     // The price is converted by the rate and truncated to two decimals before
                     // anything is multiplied, so every later figure uses the truncated price.
-                    temp.UnitPrice = ToRoundDown(setRate((double)temp.UnitPrice), 2);
-                    BeforeAmountTax = (double)temp.UnitPrice;
+                    data.UnitPrice = ToRoundDown(setRate((double)data.UnitPrice), 2);
+                    BeforeAmountTax = (double)data.UnitPrice;
                     // The line tax is rounded first and the gross is rounded again. Example with
                     // 税率 0.1: price 1000 and quantity 3 give amountResult 300 and AmountTax 3300.
-                    amountResult = setFraction(BeforeAmountTax * (int)temp.Quantity * _consumptionTaxTableData.税率);
-                    AmountTax = setFraction(amountResult + BeforeAmountTax * (int)temp.Quantity);
-                    sum2 = sum2 + setFraction(amountResult + BeforeAmountTax * (int)temp.Quantity);
+                    amountResult = setFraction(BeforeAmountTax * (int)data.Quantity * _consumptionTaxTableData.税率);
+                    AmountTax = setFraction(amountResult + BeforeAmountTax * (int)data.Quantity);
+                    grossTotal = grossTotal + setFraction(amountResult + BeforeAmountTax * (int)data.Quantity);
                     if (rbn_En.Checked)
                     { 
                         // For yen, the net total is built as rounded gross minus rounded tax, so
                         // it agrees with the per-line rounding. For dollars, the raw net product
                         // is added.
-                        sum = sum + AmountTax - amountResult; 
+                        netTotal = netTotal + AmountTax - amountResult; 
                     }
                     else
                     {
-                        sum += (BeforeAmountTax * (int)temp.Quantity);
+                        netTotal += (BeforeAmountTax * (int)data.Quantity);
                     }
                     // AmountTax is overwritten with the unrounded net line amount. In this branch
                     // the Amount column shows the pre-tax amount, while in UnitPriceTypeC it shows
                     // the tax-inclusive amount.
-                    AmountTax = BeforeAmountTax * (int)temp.Quantity;
+                    AmountTax = BeforeAmountTax * (int)data.Quantity;
                 }
 
                 grid.Rows[i].Cells[clm_UnitPrice.Name].Value = ToRoundDown(BeforeAmountTax, 2);
-                if (temp.Quantity != null)
+                if (data.Quantity != null)
                 {
-                    sum3 = sum3 + amountResult;
+                    taxTotal = taxTotal + amountResult;
                     string taxMethod = cmb_TaxationMethod.SelectedItem.Id;
                     // Only method "3" in dollars shows the unrounded amount. Every other case
                     // shows the amount passed through setFraction, which is an integer.
@@ -948,29 +946,29 @@ namespace SalesInput
 
             if (type == _UnitPriceType.UnitPriceTypeC)
             {
-                // The tax-total box shows "-" for UnitPriceTypeC. Otherwise it gets sum, the
-                // pre-tax total from the loop.
+                // The subtotal box (tbx_TotalTax) shows "-" for UnitPriceTypeC. Otherwise it gets
+                // netTotal, the pre-tax total from the loop.
                 tbx_TotalTax.Text = "-";
             }
             else
             {
                 if (rbn_En.Checked)
                 {
-                    tbx_TotalTax.Text = string.Format(strFormat, (long)sum);
+                    tbx_TotalTax.Text = string.Format(strFormat, (long)netTotal);
                 }
                 else
                 {
-                    tbx_TotalTax.Text = string.Format(strFormat, sum);
+                    tbx_TotalTax.Text = string.Format(strFormat, netTotal);
                 }
             }
             // Type D computes tax once on the pre-tax total, replacing the per-line tax sum in
-            // sum3. It also rebuilds the grand total as setFraction(sum + sum3), so rounding
-            // happens once instead of per line.
+            // taxTotal. It also rebuilds the grand total as setFraction(netTotal + taxTotal), so
+            // rounding happens once instead of per line.
             if (_UnitPriceType.UnitPriceTypeD == type)
             {
-                sum3 = setFraction(sum * _consumptionTaxTableData.税率);
+                taxTotal = setFraction(netTotal * _consumptionTaxTableData.税率);
             }
-            txb_Amount_Hidde.Text = string.Format(strFormat, sum3);
+            txb_Amount_Hidde.Text = string.Format(strFormat, taxTotal);
 
             int discount = 0;
             if (!string.IsNullOrEmpty(tbx_Discount.Text))
@@ -986,22 +984,22 @@ namespace SalesInput
 
             if (_UnitPriceType.UnitPriceTypeD == type)
             {
-                sum2 = setFraction(sum + sum3);
+                grossTotal = setFraction(netTotal + taxTotal);
             }
-            tbx_TotalAmount.Text = string.Format(strFormat, sum2 - discount);
+            tbx_TotalAmount.Text = string.Format(strFormat, grossTotal - discount);
 
         }
 
-        private double setRate(double UnitPriceTax)
+        private double setRate(double price)
         {
             if (_isRate)
             {
-                double temp = 0;
+                double rate = 0;
                 // A rate that does not parse becomes 0, which turns every converted price into 0.
-                double.TryParse(tbx_Rate.Text, out temp);
-                UnitPriceTax = UnitPriceTax * temp;
+                double.TryParse(tbx_Rate.Text, out rate);
+                price = price * rate;
             }
-            return UnitPriceTax;
+            return price;
         }
 
         /// <summary>
@@ -1044,11 +1042,10 @@ namespace SalesInput
                 // middle still count.
                 string temp = lbx_InstructionsNumber.Text.Replace('\r'.ToString(), "");
 
-                string str = temp;
-                string[] array;
-                temp = str.TrimEnd('\n');
-                array = temp.Split('\n');
-                if (array.Length > 10)
+                string[] instructionsNumbers;
+                temp = temp.TrimEnd('\n');
+                instructionsNumbers = temp.Split('\n');
+                if (instructionsNumbers.Length > 10)
                 {
                     ShowDefaultErrorMessageBox("指示書番号が10件を超えています。");
                     return;
@@ -1056,7 +1053,7 @@ namespace SalesInput
                 access = new DBAccess(Globals.InitParam);
                 access.Connect();
                 List<DataRow> listRow = new List<DataRow>();
-                listRow = get見積データ関係For指示書番号(access, array);
+                listRow = get見積データ関係For指示書番号(access, instructionsNumbers);
 
                 Reflection(listRow);
 
@@ -1080,7 +1077,7 @@ namespace SalesInput
         {
             try
             {
-                bool isactive = false;
+                bool isMatchingValue = false;
                 int custCode = 0;
                 // Customer items are matched by Id against the typed code. The matching item's
                 // _Code is parsed and passed to setBillingData.
@@ -1090,12 +1087,12 @@ namespace SalesInput
                     {
                         custCode = int.Parse(item._Code);
                         cmb_CustomerName.ItemSelect(item.Id);
-                        isactive = true;
+                        isMatchingValue = true;
                         break;
                     }
                 }
                 // 一致する取引先がない場合
-                if (!isactive)
+                if (!isMatchingValue)
                 {
                     cmb_CustomerName.ItemSelect(CommonProcessLib.CommonConstantClass._BlankCode);
                     dtp_BillingDate.Value = null;

@@ -211,7 +211,7 @@ namespace SalesInput
 
                         this.tbx_CustomerCode.Text = item.Id;
                         _instructionsNumberData.CustomerID = this.tbx_CustomerCode.Text;
-                        this.label4.ForeColor = beforeColor;
+                        this.lbl_Customer.ForeColor = beforeColor;
 
                         break;
                     }
@@ -222,7 +222,7 @@ namespace SalesInput
                 {
                     _instructionsNumberData.SalesRepresentative = DataRow["営業担当者"].ToString();
                     this.cmb_Sales.ItemSelect(_instructionsNumberData.SalesRepresentative);
-                    this.label5.ForeColor = beforeColor;
+                    this.lbl_Sales.ForeColor = beforeColor;
                 }
 
                 // Throws if no customer is selected or its code is not numeric; the catch below
@@ -245,7 +245,7 @@ namespace SalesInput
                         
                         this.txb_Billing.Text = billing;
                         _instructionsNumberData.BillingID = this.txb_Billing.Text;
-                        this.label14.ForeColor = beforeColor;
+                        this.lbl_Billing.ForeColor = beforeColor;
 
                         // getBillingData runs before the two date setters, which read
                         // _MasterCustomerRegData.
@@ -254,10 +254,10 @@ namespace SalesInput
                         getBillingData(int.Parse(this.cmb_Billing.SelectedItem.Id));
 
                         _instructionsNumberData.BillingDate = this.setBillingDate(_MasterCustomerRegData);
-                        this.label11.ForeColor = beforeColor;
+                        this.lbl_BillingDate.ForeColor = beforeColor;
 
                         _instructionsNumberData.DatePayment = this.setDatePayment(_MasterCustomerRegData);
-                        this.label12.ForeColor = beforeColor;
+                        this.lbl_DatePayment.ForeColor = beforeColor;
 
                         setTaxCategoryANDTaxationMethod();
                     }
@@ -320,15 +320,13 @@ namespace SalesInput
 
                     // An unparsable quantity or unit leaves the SalesInputData default.
                     int quantity = 0;
-                    bool b = int.TryParse(drow["数量"].ToString(), out quantity);
-                    if (b)
+                    if (int.TryParse(drow["数量"].ToString(), out quantity))
                     {
                         SalesInputData.Quantity = quantity;
                     }
 
                     int unit = 0;
-                    bool bUnit = int.TryParse(drow["単位"].ToString(), out unit);
-                    if (bUnit)
+                    if (int.TryParse(drow["単位"].ToString(), out unit))
                     {
                         SalesInputData.Unit = unit;
                     }
@@ -337,39 +335,35 @@ namespace SalesInput
                     if (isTax)
                     {
                         decimal unitPriceTax = 0;
-                        bool blUnitPriceTax = decimal.TryParse(drow["単価"].ToString(), out unitPriceTax);
-                        if (blUnitPriceTax)
+                        if (decimal.TryParse(drow["単価"].ToString(), out unitPriceTax))
                         {
                             SalesInputData.UnitPriceTax = (double)unitPriceTax;
                         }
                         // 消費税 is used as a multiplier. For example, with 1.1 a tax-included price
                         // of 1100 gives 1000 before tax. If the price did not parse, this is
                         // computed from the default.
-                        SalesInputData.UnitPrice = SalesInputData.UnitPriceTax / (double)_consumptionTaxTableData.消費税;
+                        SalesInputData.UnitPrice = SalesInputData.UnitPriceTax / _consumptionTaxTableData.消費税;
                     }
                     else
                     {
                         decimal unitPrice = 0;
-                        bool blUnitPrice = decimal.TryParse(drow["単価"].ToString(), out unitPrice);
-                        if (blUnitPrice)
+                        if (decimal.TryParse(drow["単価"].ToString(), out unitPrice))
                         {
                             SalesInputData.UnitPrice = (double)unitPrice;
                         }
                         // With the same 1.1, a price of 1000 gives 1100 including tax.
-                        SalesInputData.UnitPriceTax = SalesInputData.UnitPrice * (double)_consumptionTaxTableData.消費税;
+                        SalesInputData.UnitPriceTax = SalesInputData.UnitPrice * _consumptionTaxTableData.消費税;
                     }
 
                 SalesInputData.ProcessName = drow["工程名"].ToString();
                 int revenueItemId = 0;
-                bool bRevenueitemId = int.TryParse(drow["売上項目id"].ToString(), out revenueItemId);
-                if(bRevenueitemId)
+                if(int.TryParse(drow["売上項目id"].ToString(), out revenueItemId))
                 {
                     SalesInputData.RevenueItemId = revenueItemId;
                 }
 
                 int processDetailsNo= 0;
-                bool bProcessDetailsNo = int.TryParse(drow["工程詳細no"].ToString(), out processDetailsNo);
-                if(bProcessDetailsNo)
+                if(int.TryParse(drow["工程詳細no"].ToString(), out processDetailsNo))
                 {
                     SalesInputData.ProcessDetailsNo = processDetailsNo;
                 }

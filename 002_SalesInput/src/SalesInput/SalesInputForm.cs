@@ -266,7 +266,7 @@ namespace SalesInput
             //入力データ用の配列にも挿入を行う
             this._SalesListDatas.Insert(rowIdx, data.DeepCopy());
             //状況表示制御
-            SetGridmenu(rowIdx);
+            setGridmenu(rowIdx);
             //消費税計算付き
             this.setUnitPrice();
         }
@@ -450,7 +450,7 @@ namespace SalesInput
         /// 指定行に明細メニューを設定する
         /// </summary>
         /// <param name="rowIdx">対象行</param>
-        private void SetGridmenu(int rowIdx)
+        private void setGridmenu(int rowIdx)
         {
             DataGridViewRow addedRow = grid.Rows[rowIdx];
 
@@ -483,7 +483,7 @@ namespace SalesInput
             // The document date must be set. This line is outside the try, so a missing value
             // propagates to the caller.
             string targetDateString = this.dtp_DocumentDate.Value.Value.ToString("yyyyMMdd");
-            string templateName = string.Empty;
+            string outputFileName = string.Empty;
             string sendType = string.Empty;
             if (this.rbt_Real.Checked)
             {
@@ -510,7 +510,7 @@ namespace SalesInput
                 culture = CommonConstantClass.EnCultureInfo;
                 // The file name is {slip}_{billing name}_{yyyyMMdd}_{send type}_{◯ or ×}. The
                 // rbn_En branch uses no suffix; the other branch appends "English".
-                templateName = string.Format("{0}_{1}_{2}_{3}_{4}.xls"
+                outputFileName = string.Format("{0}_{1}_{2}_{3}_{4}.xls"
                     , this.tbx_SlipNum.Text, this.cmb_Billing.SelectedItem.Name, targetDateString, sendType, billFlag);
             }
             else
@@ -518,7 +518,7 @@ namespace SalesInput
                 templateFilePath = DELIVERY_DOL_FileTemplateName;
 
                 culture = CommonConstantClass.DolCultureInfo;
-                templateName = string.Format("{0}_{1}_{2}_{3}_{4}English.xls"
+                outputFileName = string.Format("{0}_{1}_{2}_{3}_{4}English.xls"
                     , this.tbx_SlipNum.Text, this.cmb_Billing.SelectedItem.Name, targetDateString, sendType, billFlag);
             }
 
@@ -540,20 +540,20 @@ namespace SalesInput
             {
                 // CreateDirectory does nothing if the folder already exists.
                 Directory.CreateDirectory(netFilePath);
-                netFilePath += string.Format("{0}{1}", "\\", templateName);
+                netFilePath += string.Format("{0}{1}", "\\", outputFileName);
             }
             //存在しない場合、ローカルに保存する
             else
             {
                 string currentDirectory = Directory.GetCurrentDirectory();//現在のディレクトリを取得
-                string netLocalFilePath = string.Format("{0}{1}", CommonConstantClass.LOCAL_DIRECTORY_SLIP_PATH, templateName);//保存用ローカルパス   
+                string netLocalFilePath = string.Format("{0}{1}", CommonConstantClass.LOCAL_DIRECTORY_SLIP_PATH, outputFileName);//保存用ローカルパス   
                 string localDirectoryPath = string.Format(@"{0}\{1}", currentDirectory, CommonConstantClass.LOCAL_DIRECTORY_SLIP_PATH);//ローカルディレクトリ
                 // No separator is added between the two parts, so LOCAL_DIRECTORY_SLIP_PATH has to
                 // carry its own leading one.
                 string finalLocalFilePath = currentDirectory + netLocalFilePath;//ローカルの最終パスを保存する
                 string msg = 
                     CommonClassLib.Globals.InitParam.NAS.GeneralAffairsPath + "は存在しません\nファイル"
-                    + Environment.NewLine + templateName
+                    + Environment.NewLine + outputFileName
                     + "は" + localDirectoryPath
                     + "に出力しています";
                 MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error);
@@ -579,7 +579,7 @@ namespace SalesInput
                 rowCnt--;//New行の一行削除
 
                 int printingCnt = 0;
-                int printingColPos = this.InvoicePrintingStartCol;
+                int printingRowPos = this.InvoicePrintingStartRow;
 
                 //何枚目のシートか
                 int sheetCnt = 0;
@@ -611,21 +611,21 @@ namespace SalesInput
                     }
                     // The leading apostrophe makes Excel store the postcode as text, so leading
                     // zeros survive.
-                    string text = string.Format("'{0}", _billingMasterData.PostCode);
-                    excelObject.SetTextForRange(this.AddressCol, wordingRowIndex, this.AddressCol, wordingRowIndex, text);
+                    string postCodeText = string.Format("'{0}", _billingMasterData.PostCode);
+                    excelObject.SetTextForRange(this.AddressCol, wordingRowIndex, this.AddressCol, wordingRowIndex, postCodeText);
                     wordingRowIndex++;
                 }
-                string wording2 = this.cmb_Billing.SelectedItem.Name;
+                string addresseeName = this.cmb_Billing.SelectedItem.Name;
                 string titleName = string.Empty;
-                wording2 = CommonProcessLib.CommonConstantClass.changeCompanyAcronym(wording2);
+                addresseeName = CommonProcessLib.CommonConstantClass.changeCompanyAcronym(addresseeName);
                 if (this.rbn_En.Checked)
                 {
                     // Only this layout prints the customer title after the billing name.
                     titleName = this._MasterCustomerRegData.Title;
                 }
 
-                wording2 = string.Format("{0} {1}", wording2, titleName);
-                excelObject.SetTextForRange(this.AddressCol, wordingRowIndex, this.AddressCol, wordingRowIndex, wording2);
+                addresseeName = string.Format("{0} {1}", addresseeName, titleName);
+                excelObject.SetTextForRange(this.AddressCol, wordingRowIndex, this.AddressCol, wordingRowIndex, addresseeName);
 
                 //納品日（請求日付）
                 excelObject.SetTextForRange(this.DateCol, 5, this.DateCol, 5, dtp_DocumentDate.Value.Value.ToString("yyyy/MM/dd"));
@@ -634,7 +634,7 @@ namespace SalesInput
                 //営業担当
                 excelObject.SetTextForRange(this.SalesCol, 5, this.SalesCol, 5, this.cmb_Sales.Text);
                 //伝票No
-                excelObject.SetTextForRange(this.SlipNuCol, 5, this.SlipNuCol, 5, this.tbx_SlipNum.Text);
+                excelObject.SetTextForRange(this.SlipNumCol, 5, this.SlipNumCol, 5, this.tbx_SlipNum.Text);
 
                 DataGridViewComboBoxColumn col = (DataGridViewComboBoxColumn)this.grid.Columns[clm_Detail.Name];
                 DataTable temp = (DataTable)col.DataSource;
@@ -653,7 +653,7 @@ namespace SalesInput
                         excelObject.ExcelSheetCopy(sheetCnt);
                         excelObject.SetSheetName(sheetCnt.ToString());
                         printingCnt = 0;
-                        printingColPos = this.InvoicePrintingStartCol2nd;
+                        printingRowPos = this.InvoicePrintingStartRow2nd;
 
                     }
                     else if (i == 0 && i % this.RowMax1st == 0)
@@ -670,22 +670,21 @@ namespace SalesInput
                     {
                         string detailedWord = string.Empty;
                         detailedWord = printRow.Cells[this.clm_ModelName.Name].Value.ToString();
-                        excelObject.SetTextForRange(this.InvoicePrintingModelNamePosX, printingColPos + printingCnt, this.InvoicePrintingModelNamePosX, printingColPos + printingCnt, detailedWord);
+                        excelObject.SetTextForRange(this.InvoicePrintingModelNamePosX, printingRowPos + printingCnt, this.InvoicePrintingModelNamePosX, printingRowPos + printingCnt, detailedWord);
                     }
 
                     //数量
                     if (printRow.Cells[this.clm_Quantity.Name].Value != null)
                     {
-                        excelObject.SetTextForRange(this.InvoicePrintingQuantityPosX, printingColPos + printingCnt, this.InvoicePrintingQuantityPosX, printingColPos + printingCnt, printRow.Cells[this.clm_Quantity.Name].Value.ToString());
+                        excelObject.SetTextForRange(this.InvoicePrintingQuantityPosX, printingRowPos + printingCnt, this.InvoicePrintingQuantityPosX, printingRowPos + printingCnt, printRow.Cells[this.clm_Quantity.Name].Value.ToString());
                     }
                     //単位
                     if (printRow.Cells[this.clm_Unit.Name].Value != null)
                     {
                         int unit = 0;
-                        bool result = int.TryParse(printRow.Cells[this.clm_Unit.Name].Value.ToString(), out unit);
-                        if (result && !printRow.Cells[this.clm_Unit.Name].Value.ToString().Equals(CommonConstantClass._BlankCode))
+                        if (int.TryParse(printRow.Cells[this.clm_Unit.Name].Value.ToString(), out unit) && !printRow.Cells[this.clm_Unit.Name].Value.ToString().Equals(CommonConstantClass._BlankCode))
                         {
-                            excelObject.SetTextForRange(this.InvoicePrintingUnitX, printingColPos + printingCnt, this.InvoicePrintingUnitX, printingColPos + printingCnt, printRow.Cells[this.clm_Unit.Name].FormattedValue.ToString());
+                            excelObject.SetTextForRange(this.InvoicePrintingUnitX, printingRowPos + printingCnt, this.InvoicePrintingUnitX, printingRowPos + printingCnt, printRow.Cells[this.clm_Unit.Name].FormattedValue.ToString());
                         }
                     }
 
@@ -695,33 +694,33 @@ namespace SalesInput
                         // with the culture of the chosen template.
                         double unitPrice = double.Parse(printRow.Cells[this.clm_UnitPrice.Name].Value.ToString());
                         string unitPriceString = CommonConstantClass.ReplaceComma(unitPrice.ToString("C2", culture));
-                        excelObject.SetTextForRange(this.InvoicePrintingUnitPriceX, printingColPos + printingCnt, this.InvoicePrintingUnitPriceX, printingColPos + printingCnt, unitPriceString);
+                        excelObject.SetTextForRange(this.InvoicePrintingUnitPriceX, printingRowPos + printingCnt, this.InvoicePrintingUnitPriceX, printingRowPos + printingCnt, unitPriceString);
 
                     }
 
                     if (printRow.Cells[this.clm_Amount.Name].Value != null)
                     {
-                        string text = string.Empty;
+                        string amountText = string.Empty;
                         if (this.rbn_En.Checked)
                         {
                             // In this branch the amount cell must hold a whole number, because it
                             // is parsed as a long and printed with no decimals. The other branch
                             // keeps two decimals.
                             long amount = long.Parse(printRow.Cells[this.clm_Amount.Name].Value.ToString());
-                            text = CommonConstantClass.ReplaceComma(amount.ToString("C0", culture));
+                            amountText = CommonConstantClass.ReplaceComma(amount.ToString("C0", culture));
                         }
                         else
                         {
                             double amount = double.Parse(printRow.Cells[this.clm_Amount.Name].Value.ToString());
-                            text = CommonConstantClass.ReplaceComma(amount.ToString("C2", culture));
+                            amountText = CommonConstantClass.ReplaceComma(amount.ToString("C2", culture));
                         }
-                        excelObject.SetTextForRange(this.InvoicePrintingAmountX, printingColPos + printingCnt, this.InvoicePrintingAmountX, printingColPos + printingCnt, text);
+                        excelObject.SetTextForRange(this.InvoicePrintingAmountX, printingRowPos + printingCnt, this.InvoicePrintingAmountX, printingRowPos + printingCnt, amountText);
 
                     }
 
                     if (printRow.Cells[this.clm_Remarks.Name].Value != null)
                     {
-                        excelObject.SetTextForRange(this.InvoicePrintingRemarksX, printingColPos + printingCnt, this.InvoicePrintingRemarksX, printingColPos + printingCnt, printRow.Cells[this.clm_Remarks.Name].Value.ToString());
+                        excelObject.SetTextForRange(this.InvoicePrintingRemarksX, printingRowPos + printingCnt, this.InvoicePrintingRemarksX, printingRowPos + printingCnt, printRow.Cells[this.clm_Remarks.Name].Value.ToString());
                     }
                     printingCnt++;
                 }
@@ -733,15 +732,15 @@ namespace SalesInput
                     // The discount text must parse as an int. Anything else throws and is reported
                     // by the catch below. The value is negated so the line prints as a deduction;
                     // for example, 5000 is written as -5000 in currency format.
-                    long longValue = int.Parse(discountValue);
-                    if (longValue != 0)
+                    long discountAmount = int.Parse(discountValue);
+                    if (discountAmount != 0)
                     {
                        
-                        longValue *= -1;
+                        discountAmount *= -1;
                         if (rowCnt < this.RowMax1st)
                         {
                             excelObject.SetTextForRange(this.InvoicePrintingModelNamePosX, this.DiscountRow1st, this.InvoicePrintingModelNamePosX, this.DiscountRow1st, "出精値引き");
-                            discountValue = CommonConstantClass.ReplaceComma(longValue.ToString("C0", culture));
+                            discountValue = CommonConstantClass.ReplaceComma(discountAmount.ToString("C0", culture));
                             excelObject.SetTextForRange(this.InvoicePrintingAmountX, this.DiscountRow1st, this.InvoicePrintingAmountX, this.DiscountRow1st, discountValue);
                         }
                         else
@@ -755,40 +754,40 @@ namespace SalesInput
                                 sheetCnt++;
                                 excelObject.ExcelSheetCopy(sheetCnt);
                                 excelObject.SetSheetName(sheetCnt.ToString());
-                                printingColPos = this.InvoicePrintingStartCol2nd;
+                                printingRowPos = this.InvoicePrintingStartRow2nd;
                             }
-                            excelObject.SetTextForRange(this.InvoicePrintingModelNamePosX, this.DiscountRow2st, this.InvoicePrintingModelNamePosX, this.DiscountRow2st, "出精値引き");
-                            discountValue = CommonConstantClass.ReplaceComma(longValue.ToString("C0", culture));
-                            excelObject.SetTextForRange(this.InvoicePrintingAmountX, this.DiscountRow2st, this.InvoicePrintingAmountX, this.DiscountRow2st, discountValue);
+                            excelObject.SetTextForRange(this.InvoicePrintingModelNamePosX, this.DiscountRow2nd, this.InvoicePrintingModelNamePosX, this.DiscountRow2nd, "出精値引き");
+                            discountValue = CommonConstantClass.ReplaceComma(discountAmount.ToString("C0", culture));
+                            excelObject.SetTextForRange(this.InvoicePrintingAmountX, this.DiscountRow2nd, this.InvoicePrintingAmountX, this.DiscountRow2nd, discountValue);
                         }
                     }
                 }
 
-                string subtotalValue = string.Empty;
-                string subtotalTaxValue = string.Empty;
-                // Tax method "3" and tax method "2" print a dash for the subtotal. Method "2" also
-                // prints a dash for the tax.
+                string consumptionTaxValue = string.Empty;
+                string netSubtotalValue = string.Empty;
+                // Tax method "3" and tax method "2" print a dash for the tax. Method "2" also
+                // prints a dash for the subtotal.
                 if (this.cmb_TaxationMethod.SelectedItem.Id.Equals("3"))//非課税
                 {
-                    subtotalValue = "－";
-                    subtotalTaxValue = tbx_TotalTax.Text;
+                    consumptionTaxValue = "－";
+                    netSubtotalValue = tbx_TotalTax.Text;
                 }
                 else if (this.cmb_TaxationMethod.SelectedItem.Id.Equals("2"))//税込
                 {
-                    subtotalValue = "－";
-                    subtotalTaxValue = "－";
+                    consumptionTaxValue = "－";
+                    netSubtotalValue = "－";
                 }
                 else
                 {
                     if (this.cmb_TaxCategory.SelectedItem.Id.Equals("3"))//非課税
                     {
-                        subtotalValue = "－";
-                        subtotalTaxValue = tbx_TotalTax.Text;
+                        consumptionTaxValue = "－";
+                        netSubtotalValue = tbx_TotalTax.Text;
                     }
                     else
                     {
-                        subtotalValue = txb_Amount_Hidde.Text;
-                        subtotalTaxValue = tbx_TotalTax.Text;
+                        consumptionTaxValue = txb_Amount_Hidde.Text;
+                        netSubtotalValue = tbx_TotalTax.Text;
                     }
                 }
 
@@ -796,15 +795,15 @@ namespace SalesInput
                 int anotherTableAppendAddrY = 0;
 
                 //1枚目に出力
-                if (printingColPos == this.InvoicePrintingStartCol)
+                if (printingRowPos == this.InvoicePrintingStartRow)
                 {
                     string wordingText = string.Empty;
                     if (this.rbn_En.Checked)
                     {
-                        wordingText = CommonConstantClass.ReplaceComma(subtotalTaxValue);
+                        wordingText = CommonConstantClass.ReplaceComma(netSubtotalValue);
                         excelObject.SetTextForRange(this.TotalTaxCol, this.TotalRow1st, this.TotalTaxCol, this.TotalRow1st, wordingText);
 
-                        wordingText = CommonConstantClass.ReplaceComma(subtotalValue);
+                        wordingText = CommonConstantClass.ReplaceComma(consumptionTaxValue);
                         excelObject.SetTextForRange(this.AmountCol, this.TotalRow1st, this.AmountCol, this.TotalRow1st, wordingText);
 
                         excelObject.SetTextForRange(this.AbstractCol, this.TotalRow1st, this.AbstractCol, this.TotalRow1st, txb_Memo.Text);
@@ -822,17 +821,17 @@ namespace SalesInput
                     {
                         wordingText = CommonConstantClass.ReplaceComma(this.tbx_TotalAmount.Text);
                     }
-                    excelObject.SetTextForRange(this.TotalAmount, this.TotalRow1st, this.TotalAmount, this.TotalRow1st, wordingText);
+                    excelObject.SetTextForRange(this.TotalAmountCol, this.TotalRow1st, this.TotalAmountCol, this.TotalRow1st, wordingText);
                 }
                 else//2枚目以降に出力
                 {
                     string wordingText = string.Empty;
                     if (this.rbn_En.Checked)
                     {
-                        wordingText = CommonConstantClass.ReplaceComma(subtotalTaxValue);
+                        wordingText = CommonConstantClass.ReplaceComma(netSubtotalValue);
                         excelObject.SetTextForRange(this.TotalTaxCol, this.TotalRow2nd, this.TotalTaxCol, this.TotalRow2nd, wordingText);
 
-                        wordingText = CommonConstantClass.ReplaceComma(subtotalValue);
+                        wordingText = CommonConstantClass.ReplaceComma(consumptionTaxValue);
                         excelObject.SetTextForRange(this.AmountCol, this.TotalRow2nd, this.AmountCol, this.TotalRow2nd, wordingText);
                         excelObject.SetTextForRange(this.AbstractCol, this.TotalRow2nd, this.AbstractCol, this.TotalRow2nd, txb_Memo.Text);
                         anotherTableAppendAddrX = this.taxWordingColIndex;
@@ -847,14 +846,14 @@ namespace SalesInput
                     {
                         wordingText = CommonConstantClass.ReplaceComma(this.tbx_TotalAmount.Text);
                     }
-                    excelObject.SetTextForRange(this.TotalAmount, this.TotalRow2nd, this.TotalAmount, this.TotalRow2nd, wordingText);
+                    excelObject.SetTextForRange(this.TotalAmountCol, this.TotalRow2nd, this.TotalAmountCol, this.TotalRow2nd, wordingText);
                 }
                 //円建てで税込の場合のみ、下に「※本納品書は税込表記になります」
                 if (this.cmb_TaxationMethod.SelectedItem.Id.Equals("2") && this.rbn_En.Checked)
                 {
-                    string tax = "※本納品書は税込表記になります";
+                    string taxNote = "※本納品書は税込表記になります";
                     excelObject.SetTextForRange(anotherTableAppendAddrX, anotherTableAppendAddrY,
-                        anotherTableAppendAddrX, anotherTableAppendAddrY, tax);
+                        anotherTableAppendAddrX, anotherTableAppendAddrY, taxNote);
                 }
 
                 //使用されていないシートの削除
@@ -909,7 +908,7 @@ namespace SalesInput
                 e.Handled = true;
             }
         }
-        private void grid_KeyPress2(object sender, KeyPressEventArgs e)
+        private void grid_KeyPressDecimal(object sender, KeyPressEventArgs e)
         {
             // This variant also lets the minus sign and the decimal point through.
             if ((e.KeyChar < '0' || e.KeyChar > '9') && (e.KeyChar != 8) && (e.KeyChar != '-') && (e.KeyChar != '.'))
@@ -977,13 +976,13 @@ namespace SalesInput
             // The new Value is the current maximum plus one; a maximum of 12 gives 13. An empty
             // table leaves findDatas empty, and indexing [0] then throws.
             DataRow[] findDatas = DetailTable.Select("Value = MAX(Value)");
-            int dataCount = int.Parse(findDatas[0]["Value"].ToString()) + 1;
+            int provisionalId = int.Parse(findDatas[0]["Value"].ToString()) + 1;
             // The generated Value is recorded in _ProvisionalIDList so these added entries can be
             // told apart from the loaded ones.
-            this._ProvisionalIDList.Add(dataCount);        
+            this._ProvisionalIDList.Add(provisionalId);        
             // The argument order assumes the table's columns are Display first, then Value.
-            DetailTable.Rows.Add(DetailValue, dataCount);
-            string findRow = string.Format("Value ={0}", dataCount);
+            DetailTable.Rows.Add(DetailValue, provisionalId);
+            string findRow = string.Format("Value ={0}", provisionalId);
             findDatas = DetailTable.Select(findRow);
             return findDatas;  
         }
